@@ -5,7 +5,7 @@ cd "$(dirname "$0")"
 ROOT=$PWD
 RUN=$ROOT/.run
 mkdir -p "$RUN"
-. ./settings.conf
+set -a; . ./settings.conf; set +a
 export MONO_IOMAP=all
 PROJECTS="001_ClientBank/src/ClientBank.vbproj tests/Tests.vbproj"
 
@@ -15,6 +15,7 @@ build() {
 
 run_tests() {
   build
+  # start what the tests need (each start is idempotent)
   local runner; runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
   local rc=0
   mono "$runner" tests/bin/Tests.dll -noappdomain -parallel none -xml "$RUN/results.xml" || rc=$?
