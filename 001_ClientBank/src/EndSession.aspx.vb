@@ -71,7 +71,7 @@ Public Class EndSession
         Session("FltPlatKodVal") = ""
         Session("FltPlatKodStr") = ""
         Session("FltPlatPl") = ""
-        Session("FltPlatSortName1") = "D_PLAT"
+        Session("FltPlatSortName1") = "D_REFER"
         Session("FltPlatSortName2") = "DIRECTION"
         Session("FltPlatSortDir1") = "DESC"
         Session("FltPlatSortDir2") = "ASC"

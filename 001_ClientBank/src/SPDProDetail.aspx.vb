@@ -41,7 +41,7 @@ Public Class SPDProDetail
             ' below.
             Response.Redirect("EndSession.aspx", True)
         End If
-        Session.Item("ActPage") = "SPDDetail.aspx"
+        Session.Item("ActPage") = "SPDProDetail.aspx"
         ErrTxt.Text = ""
         GetDetailSPD()
 

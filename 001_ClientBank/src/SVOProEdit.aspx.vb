@@ -471,7 +471,7 @@ Public Class SVOProEdit
             'Заполнение поля Наименование валюты цены контракта
             LblNameValK.Text = dsSpr.Rows(0).Item("NAME_VALK").ToString
             'Заполнение поля Сумма в валюте цены контракта
-            SumK.Text = Convert.ToDecimal(dsSpr.Rows(0).Item("SUMK")).ToString("###############0.00")
+            If Not dsSpr.Rows(0).Item("SUMK") Is DBNull.Value Then SumK.Text = Convert.ToDecimal(dsSpr.Rows(0).Item("SUMK")).ToString("###############0.00") Else SumK.Text = ""
             'Заполнение поля Примечание к операции
             PrimOper.Text = dsSpr.Rows(0).Item("PRIM_OPER").ToString
             'Заполнение поля Примечание клиента

@@ -164,7 +164,7 @@ Public Class FrmUserD
                     bCheck = False
                 End If
 
-                If CDate(Trim(TBD_end.Text)) <= CDate(Trim(TBD_beg.Text)) Then
+                If CheckDate(Trim(TBD_beg.Text)) AndAlso CheckDate(Trim(TBD_end.Text)) AndAlso CDate(Trim(TBD_end.Text)) <= CDate(Trim(TBD_beg.Text)) Then
                     MsgBox("Дата окончания работы  пользователя должна" + vbCrLf + " быть больше даты начала работы пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
                     bCheck = False
                 End If
@@ -219,7 +219,7 @@ Public Class FrmUserD
                     bCheck = False
                 End If
 
-                If CDate(Trim(TBD_end.Text)) <= CDate(Trim(TBD_beg.Text)) Then
+                If CheckDate(Trim(TBD_beg.Text)) AndAlso CheckDate(Trim(TBD_end.Text)) AndAlso CDate(Trim(TBD_end.Text)) <= CDate(Trim(TBD_beg.Text)) Then
                     MsgBox("Дата окончания работы  пользователя должна" + vbCrLf + " быть больше даты начала работы пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
                     bCheck = False
                 End If

@@ -23,7 +23,7 @@ Public Class FrmFindInCol
             tbFindText.Focus()
         Else
             ' True selects the downward search; the checkbox decides whether letter case matters.
-            If Not REFRESH.FindInCol(tbFindText.Text, True, ChkRegistr.Checked) Then
+            If Not W3_VK.REFRESH.FindInCol(tbFindText.Text, True, ChkRegistr.Checked) Then
                 MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", 64, Me.Text)
             End If
         End If
@@ -34,7 +34,7 @@ Public Class FrmFindInCol
             MsgBox("Контекст поиска не указан.", 64, Me.Text)
             tbFindText.Focus()
         Else
-            If Not REFRESH.FindInCol(tbFindText.Text, False, ChkRegistr.Checked) Then
+            If Not W3_VK.REFRESH.FindInCol(tbFindText.Text, False, ChkRegistr.Checked) Then
                 MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", 64, Me.Text)
             End If
         End If

@@ -87,12 +87,12 @@ Public Class FrmPassword
         ' A failed write shows the message and returns before AppMain, so sign-in does not
         ' proceed.
         On Error GoTo ErrHand
-        Call INIFILES.SetPrivateIni("W3_VK", "LastUserName", Trim(gAppUserName), gBCCASINIFileName)
+        Call INIFILES.SetPrivateIni(gAppName, "LastUserName", Trim(gAppUserName), gBCCASINIFileName)
 
         ' Errors raised inside AppMain go to the caller, not to the file-write message below.
         On Error GoTo 0
 
-        Call VK.AppMain()
+        Call AppMain()
 
         Exit Sub
 
@@ -127,7 +127,7 @@ ErrHand:
         ' If the read fails, sUserName stays Nothing; Trim of Nothing gives "", so the box is
         ' cleared.
         On Error Resume Next
-        sUserName = INIFILES.GetPrivateIni("W3_VK", "LastUserName", gBCCASINIFileName)
+        sUserName = INIFILES.GetPrivateIni(gAppName, "LastUserName", gBCCASINIFileName)
 
         On Error GoTo 0
         If Len(Trim(sUserName)) > 0 Then

@@ -32,7 +32,7 @@ Public Class FrmSPR_CONFIRMD
       cmbNameVALK.Items.Clear()
       ' The parent list index also selects the entry in the REFRESH arrays, so an item must be
       ' selected there and the arrays must stay in the same order as the list items.
-      i = VK.KontraktVALWRead(REFRESH.aSPR_ID_PS_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex), cmbVALK, cmbNameVALK)
+      i = VK.KontraktVALWRead(W3_VK.REFRESH.aSPR_ID_PS_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex), cmbVALK, cmbNameVALK)
       If i = 0 Then cmbVALK.SelectedIndex = 0
 
       cmbTYPE.Items.Clear()
@@ -79,7 +79,7 @@ Public Class FrmSPR_CONFIRMD
    Private Sub Read_SPR_CONFIRM()
 
 
-      tbNumberSpravki.Text = CStr(REFRESH.aSPR_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex))
+      tbNumberSpravki.Text = CStr(W3_VK.REFRESH.aSPR_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex))
       ' The date is cut from the same item at a fixed offset from the end: 11 characters starting
       ' 41 from the end. For a 60-character item, these are characters 19 to 29. The value is
       ' trimmed before it is compared or used.
@@ -187,7 +187,7 @@ Public Class FrmSPR_CONFIRMD
          Dim Command As New SqlCommand( _
             "EXECUTE W3_SPR_CONFIRM_PROJECT_UPDATE_VK  @BANK_ID       = " & CStr(gBANK_ID) & _
             ", @RESIDENT_ID   = " & CStr(gCurID.RESIDENT_ID) & _
-            ", @PS_ID            = " & CStr(REFRESH.aSPR_ID_PS_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex)) & _
+            ", @PS_ID            = " & CStr(W3_VK.REFRESH.aSPR_ID_PS_ID(FrmSPR_CONFIRM.FCombobox.SelectedIndex)) & _
              ",  @SPR_ID_PROJECT        = @SPR_ID_PROJECT" & _
             ", @NPP           = @NPP" & _
             ", @PRIM_OPER         = @PRIM_OPER" & _
@@ -212,7 +212,7 @@ Public Class FrmSPR_CONFIRMD
          ' and only moves focus to tbNPP.
          Select Case rc
             Case 0
-               Call REFRESH.FillSPR_CONFIRM_Project(gCurID.RESIDENT_ID)
+               Call W3_VK.REFRESH.FillSPR_CONFIRM_Project(gCurID.RESIDENT_ID)
                ' Reselects the same certificate in the parent list after the refresh by rebuilding
                ' its exact item text: number, two spaces, "от", date, two spaces, "по ПС №", PS
                ' number. If the refreshed list formats items differently, FindStringExact returns

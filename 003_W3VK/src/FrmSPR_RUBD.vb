@@ -70,11 +70,10 @@ Public Class FrmSPR_RUBD
 
     Private Sub Read_SPR_RUB_PROJECT()
 
-        ' Both lookups use the selected index of FrmSPR_RUB.FCombobox. They need an item selected
-        ' there, and they need aSPR_RUB_ID and the DS_RUB rows to be in the same order as that
-        ' list.
+        ' Both lookups use the selected index of FrmSPR_RUB.FCombobox, so they need an item
+        ' selected there; the account is taken from the DS_RUB row of that draft.
         Me.tbNumberSpravki.Text = CStr(aSPR_RUB_ID(FrmSPR_RUB.FCombobox.SelectedIndex))
-        Me.cmbNumSchet.SelectedIndex = Me.cmbNumSchet.FindStringExact(Trim(FrmSPR_RUB.DS_RUB.Tables(0).Rows(FrmSPR_RUB.FCombobox.SelectedIndex).Item("N_SCHET")))
+        Me.cmbNumSchet.SelectedIndex = Me.cmbNumSchet.FindStringExact(Trim(FrmSPR_RUB.DS_RUB.Tables(0).Select("SPR_ID_PROJECT = " & aSPR_RUB_ID(FrmSPR_RUB.FCombobox.SelectedIndex))(0).Item("N_SCHET")))
         ' Takes the 11 characters that sit 19 places before the account number at the end of the
         ' selected list text. For example, an item 60 characters long with a 20-character account
         ' gives Mid(item, 21, 11). This only works while that list keeps the same fixed layout and

@@ -96,7 +96,7 @@ Public Class FrmSPR_VAL_OPRD
 
         ' REFRESH.aSPR_VAL_ID is indexed by the parent combo position, so that array and the combo
         ' items must stay in the same order.
-        tbNumberSpravki.Text = CStr(REFRESH.aSPR_VAL_ID(FrmSPR_VAL_OPR.FCombobox.SelectedIndex))
+        tbNumberSpravki.Text = CStr(W3_VK.REFRESH.aSPR_VAL_ID(FrmSPR_VAL_OPR.FCombobox.SelectedIndex))
 
         ' Takes the last 11 characters of the selected item, a space plus a 10-character date; for
         ' a 30-character item that is characters 20 to 30. Callers trim the leading space.
@@ -296,7 +296,7 @@ Public Class FrmSPR_VAL_OPRD
             gConString.Close()
         End Try
 
-        REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
+        W3_VK.REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
         ' Reselects the certificate after the refresh by rebuilding its exact combo text, with two
         ' spaces before "от"; this must stay identical to the text the refreshed list uses, or
         ' nothing is selected.
@@ -358,7 +358,7 @@ Public Class FrmSPR_VAL_OPRD
                             MsgBox("Изменения внесены в базу данных.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Удаление справки о валютных операциях")
                     End Select
 
-                    REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
+                    W3_VK.REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
 
                 Catch ex As Exception
                     MsgError("Ошибка при удалении справки о валютных операциях." & vbNewLine & ex.ToString, "Удаление справки о валютных операциях")
@@ -396,7 +396,7 @@ Public Class FrmSPR_VAL_OPRD
                             MsgBox("Изменения внесены в базу данных.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Удаление валютной операции")
                     End Select
 
-                    REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
+                    W3_VK.REFRESH.FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
 
                 Catch ex As Exception
                     MsgError("Ошибка при удалении валютной операции." & vbNewLine & ex.ToString, "Удаление валютной операции")

@@ -5,12 +5,6 @@ Option Explicit On
 ''' string rather than Nothing.
 ''' </summary>
 Module INIFILES
-    Public Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByRef lpAppName As String, ByRef lpKeyName As String, ByRef lpDefault As String, ByRef lpReturnedString As String, ByVal nSize As Long) As Integer
-    Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByRef lpApplicationName As String, ByRef lpKeyName As String, ByRef lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Integer, ByRef lpFileName As String) As Integer
-    Public Declare Function GetSystemDirectory Lib "kernel32" Alias "GetSystemDirectoryA" (ByRef lpBuffer As String, ByVal nSize As Long) As Integer
-    Public Declare Function GetWindowsDirectory Lib "kernel32" Alias "GetWindowsDirectoryA" (ByRef lpBuffer As String, ByVal nSize As Long) As Integer
-    Public Declare Function WriteProfileString Lib "kernel32" Alias "WriteProfileStringA" (ByRef lpszSection As String, ByRef lpszKeyName As String, ByRef lpszString As String) As Integer
-    Public Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByRef lpApplicationName As String, ByRef lpKeyName As String, ByRef lpString As String, ByRef lpFileName As String) As Integer
 
     Public Function GetIni(ByVal AppName As String, ByVal KeyWord As String) As String
         Dim ResultStr As String

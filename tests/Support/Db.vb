@@ -30,4 +30,23 @@ Public Module Db
         last += 1
         Return last
     End Function
+
+    ''' <summary>Inserts a fresh bank, a client of it and its web user (valid today, not blocked).</summary>
+    Public Function NewWebUser() As WebUser
+        Dim u As New WebUser With {.BankId = NewId(), .ResidentId = NewId(), .Name = "u" & NewId(), .Password = "pw" & NewId()}
+        Sql(String.Format("INSERT INTO BANKS (BANK_ID, NAMEB) VALUES ({0}, 'Банк {0}');" &
+            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER, INN, OGRN) VALUES ({0}, {1}, 'Клиент {1}', '77{1}', '10277{1}');" &
+            "INSERT INTO W3_USERS (BANK_ID, RESIDENT_ID, W3_USER_ID, W3_USER_PW, D_BEG, D_END) " &
+            "VALUES ({0}, {1}, '{2}', '{3}', CURDATE() - INTERVAL 1 DAY, CURDATE() + INTERVAL 1 YEAR);",
+            u.BankId, u.ResidentId, u.Name, u.Password))
+        Return u
+    End Function
 End Module
+
+''' <summary>A web user made by Db.NewWebUser: sign-in name and password, and its bank and client.</summary>
+Public Class WebUser
+    Public Name As String
+    Public Password As String
+    Public BankId As Integer
+    Public ResidentId As Integer
+End Class

@@ -22,7 +22,7 @@ Public Class Site
             Dim name = Attr(m.Value, "name"), type = Attr(m.Value, "type").ToLower()
             If name Is Nothing OrElse type = "submit" OrElse type = "button" OrElse type = "image" Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso m.Value.ToLower().IndexOf("checked") < 0 Then Continue For
-            values(name) = If(WebUtility.HtmlDecode(Attr(m.Value, "value")), "on")
+            values(name) = If(WebUtility.HtmlDecode(Attr(m.Value, "value")), If(type = "checkbox" OrElse type = "radio", "on", ""))
         Next
         For Each m As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim sel = Regex.Match(m.Groups(2).Value, "<option[^>]*selected[^>]*value=""([^""]*)""|<option[^>]*value=""([^""]*)""[^>]*selected", RegexOptions.IgnoreCase)

@@ -1,0 +1,117 @@
+-- Deal passports, payments and the bank control statement as the client sees them on the site
+-- (001: PS.aspx, PSDetail.aspx, Plat.aspx, VBKDetail.aspx). Read-only; every call is limited to the signed-in client.
+-- Sort keys arrive as names (SORT_NAME1/2) with ASC/DESC; each name maps to a column in a CASE, no SQL is built.
+DELIMITER //
+
+-- Contract types for the PS filter list; the first row (KOD '') is "all types", i.e. no filter.
+DROP PROCEDURE IF EXISTS W3_VID_KONTR_SELECT //
+CREATE PROCEDURE W3_VID_KONTR_SELECT()
+BEGIN
+    SELECT KOD, NAMEVID FROM (SELECT '' AS KOD, 'Все' AS NAMEVID UNION ALL SELECT KOD, NAMEVID FROM VID_KONTR) V
+     ORDER BY KOD;
+END //
+
+-- The client's passports, filtered (NULL = no filter) and sorted by two keys:
+-- TYPE, N_PS, N_KONTR, D_KONTR, KVALK, SUMK, D_END, D_CLOSE. N_PS_BEG/END bound the first 8 characters
+-- of the number; TYPE_CLOSE 'O' = open passports (no D_CLOSE), 'C' = closed ones.
+DROP PROCEDURE IF EXISTS W3_PS_SELECT //
+CREATE PROCEDURE W3_PS_SELECT(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_TYPE CHAR(1),
+    IN p_N_PS_BEG VARCHAR(8), IN p_N_PS_END VARCHAR(8), IN p_D_KONTR_BEG DATETIME, IN p_D_KONTR_END DATETIME,
+    IN p_D_END_BEG DATETIME, IN p_D_END_END DATETIME, IN p_KVALK CHAR(3), IN p_TYPE_CLOSE VARCHAR(2),
+    IN p_SORT_NAME1 CHAR(30), IN p_SORT_NAME2 CHAR(30), IN p_SORT_DIRECTION1 CHAR(4), IN p_SORT_DIRECTION2 CHAR(4))
+BEGIN
+    SELECT PS_ID, TYPE, NAMEVID, N_PS, N_KONTR, D_KONTR, KVALK, SUMK, D_END, D_CLOSE
+      FROM (SELECT P.*, V.NAMEVID,
+                   CASE TRIM(p_SORT_NAME1) WHEN 'TYPE' THEN P.TYPE WHEN 'N_PS' THEN P.N_PS WHEN 'N_KONTR' THEN P.N_KONTR
+                        WHEN 'D_KONTR' THEN DATE_FORMAT(P.D_KONTR, '%Y%m%d') WHEN 'KVALK' THEN P.KVALK
+                        WHEN 'SUMK' THEN LPAD(P.SUMK, 20, '0') WHEN 'D_END' THEN DATE_FORMAT(P.D_END, '%Y%m%d')
+                        WHEN 'D_CLOSE' THEN DATE_FORMAT(P.D_CLOSE, '%Y%m%d') END AS K1,
+                   CASE TRIM(p_SORT_NAME2) WHEN 'TYPE' THEN P.TYPE WHEN 'N_PS' THEN P.N_PS WHEN 'N_KONTR' THEN P.N_KONTR
+                        WHEN 'D_KONTR' THEN DATE_FORMAT(P.D_KONTR, '%Y%m%d') WHEN 'KVALK' THEN P.KVALK
+                        WHEN 'SUMK' THEN LPAD(P.SUMK, 20, '0') WHEN 'D_END' THEN DATE_FORMAT(P.D_END, '%Y%m%d')
+                        WHEN 'D_CLOSE' THEN DATE_FORMAT(P.D_CLOSE, '%Y%m%d') END AS K2
+              FROM PS P LEFT JOIN VID_KONTR V ON V.KOD = P.TYPE
+             WHERE P.BANK_ID = p_BANK_ID AND P.RESIDENT_ID = p_RESIDENT_ID
+               AND (p_TYPE IS NULL OR TRIM(p_TYPE) = '' OR P.TYPE = p_TYPE)
+               AND (p_N_PS_BEG IS NULL OR LEFT(P.N_PS, 8) >= TRIM(p_N_PS_BEG))
+               AND (p_N_PS_END IS NULL OR LEFT(P.N_PS, 8) <= TRIM(p_N_PS_END))
+               AND (p_D_KONTR_BEG IS NULL OR P.D_KONTR >= DATE(p_D_KONTR_BEG))
+               AND (p_D_KONTR_END IS NULL OR P.D_KONTR <= DATE(p_D_KONTR_END))
+               AND (p_D_END_BEG IS NULL OR P.D_END >= DATE(p_D_END_BEG))
+               AND (p_D_END_END IS NULL OR P.D_END <= DATE(p_D_END_END))
+               AND (p_KVALK IS NULL OR P.KVALK = TRIM(p_KVALK))
+               AND (p_TYPE_CLOSE IS NULL OR (TRIM(p_TYPE_CLOSE) = 'O' AND P.D_CLOSE IS NULL)
+                    OR (TRIM(p_TYPE_CLOSE) = 'C' AND P.D_CLOSE IS NOT NULL))) T
+     ORDER BY IF(TRIM(p_SORT_DIRECTION1) = 'DESC', NULL, K1) ASC, IF(TRIM(p_SORT_DIRECTION1) = 'DESC', K1, NULL) DESC,
+              IF(TRIM(p_SORT_DIRECTION2) = 'DESC', NULL, K2) ASC, IF(TRIM(p_SORT_DIRECTION2) = 'DESC', K2, NULL) DESC,
+              N_PS;
+END //
+
+-- One passport of the client with the names of its contract type and currency (PSDetail.aspx).
+DROP PROCEDURE IF EXISTS W3_PS_SELECT_BY_ID //
+CREATE PROCEDURE W3_PS_SELECT_BY_ID(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT)
+BEGIN
+    SELECT P.PS_ID, P.N_PS, P.TYPE, V.NAMEVID, P.N_KONTR, P.D_KONTR, P.KVALK, W.NAMEV, P.SUMK, P.D_END, P.D_CLOSE
+      FROM PS P LEFT JOIN VID_KONTR V ON V.KOD = P.TYPE LEFT JOIN VALW W ON W.KOD = P.KVALK
+     WHERE P.BANK_ID = p_BANK_ID AND P.RESIDENT_ID = p_RESIDENT_ID AND P.PS_ID = p_PS_ID;
+END //
+
+-- The client's payments, filtered (NULL = no filter) and sorted by two keys: N_PS, D_PLAT (also named D_REFER),
+-- DIRECTION, KODOP, VALP, SUMP, VALK, SUMK, KODS. PLAT_BY_PS: 'A' = payments of passport PS_ID,
+-- 'P' = payments with a passport, 'W' = without one; PS_ID filters only with 'A'.
+DROP PROCEDURE IF EXISTS W3_OPLATA_SELECT //
+CREATE PROCEDURE W3_OPLATA_SELECT(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT, IN p_DIRECTION CHAR(1),
+    IN p_D_PLAT_BEG DATETIME, IN p_D_PLAT_END DATETIME, IN p_KODOP CHAR(5), IN p_VALP CHAR(3), IN p_KODS CHAR(3),
+    IN p_PLAT_BY_PS VARCHAR(1),
+    IN p_SORT_NAME1 CHAR(30), IN p_SORT_NAME2 CHAR(30), IN p_SORT_DIRECTION1 CHAR(4), IN p_SORT_DIRECTION2 CHAR(4))
+BEGIN
+    SELECT OPLATA_ID, N_PS, D_PLAT, DIRECTION, KODOP, VALP, SUMP, VALK, SUMK, KODS
+      FROM (SELECT O.*, P.N_PS,
+                   CASE TRIM(p_SORT_NAME1) WHEN 'N_PS' THEN P.N_PS WHEN 'D_PLAT' THEN DATE_FORMAT(O.D_PLAT, '%Y%m%d')
+                        WHEN 'D_REFER' THEN DATE_FORMAT(O.D_PLAT, '%Y%m%d') WHEN 'DIRECTION' THEN O.DIRECTION
+                        WHEN 'KODOP' THEN O.KODOP WHEN 'VALP' THEN O.VALP WHEN 'SUMP' THEN LPAD(O.SUMP, 20, '0')
+                        WHEN 'VALK' THEN O.VALK WHEN 'SUMK' THEN LPAD(O.SUMK, 20, '0') WHEN 'KODS' THEN O.KODS END AS K1,
+                   CASE TRIM(p_SORT_NAME2) WHEN 'N_PS' THEN P.N_PS WHEN 'D_PLAT' THEN DATE_FORMAT(O.D_PLAT, '%Y%m%d')
+                        WHEN 'D_REFER' THEN DATE_FORMAT(O.D_PLAT, '%Y%m%d') WHEN 'DIRECTION' THEN O.DIRECTION
+                        WHEN 'KODOP' THEN O.KODOP WHEN 'VALP' THEN O.VALP WHEN 'SUMP' THEN LPAD(O.SUMP, 20, '0')
+                        WHEN 'VALK' THEN O.VALK WHEN 'SUMK' THEN LPAD(O.SUMK, 20, '0') WHEN 'KODS' THEN O.KODS END AS K2
+              FROM OPLATA O LEFT JOIN PS P ON P.PS_ID = O.PS_ID
+             WHERE O.BANK_ID = p_BANK_ID AND O.RESIDENT_ID = p_RESIDENT_ID
+               AND (p_DIRECTION IS NULL OR TRIM(p_DIRECTION) = '' OR O.DIRECTION = p_DIRECTION)
+               AND (p_D_PLAT_BEG IS NULL OR O.D_PLAT >= DATE(p_D_PLAT_BEG))
+               AND (p_D_PLAT_END IS NULL OR O.D_PLAT <= DATE(p_D_PLAT_END))
+               AND (p_KODOP IS NULL OR O.KODOP = TRIM(p_KODOP))
+               AND (p_VALP IS NULL OR O.VALP = TRIM(p_VALP))
+               AND (p_KODS IS NULL OR O.KODS = TRIM(p_KODS))
+               AND (p_PLAT_BY_PS IS NULL OR (p_PLAT_BY_PS = 'A' AND O.PS_ID = p_PS_ID)
+                    OR (p_PLAT_BY_PS = 'P' AND O.PS_ID IS NOT NULL) OR (p_PLAT_BY_PS = 'W' AND O.PS_ID IS NULL))) T
+     ORDER BY IF(TRIM(p_SORT_DIRECTION1) = 'DESC', NULL, K1) ASC, IF(TRIM(p_SORT_DIRECTION1) = 'DESC', K1, NULL) DESC,
+              IF(TRIM(p_SORT_DIRECTION2) = 'DESC', NULL, K2) ASC, IF(TRIM(p_SORT_DIRECTION2) = 'DESC', K2, NULL) DESC,
+              D_PLAT DESC, OPLATA_ID;
+END //
+
+-- Bank control statement of one passport of the client, four result sets:
+-- 0 the passport, its client and bank (no row: not the client's passport); 1 totals in the contract currency;
+-- 2 the payments of the passport; 3 the supporting documents of its registered certificates.
+DROP PROCEDURE IF EXISTS W3_VBK_SELECT_BY_ID //
+CREATE PROCEDURE W3_VBK_SELECT_BY_ID(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT)
+BEGIN
+    SELECT P.N_PS, P.N_KONTR, P.D_KONTR, P.KVALK, W.NAMEV, P.SUMK, P.D_END, P.D_CLOSE,
+           R.NAMER, R.INN, R.OGRN, B.NAMEB
+      FROM PS P JOIN RESIDENTS R ON R.BANK_ID = P.BANK_ID AND R.RESIDENT_ID = P.RESIDENT_ID
+      LEFT JOIN BANKS B ON B.BANK_ID = P.BANK_ID LEFT JOIN VALW W ON W.KOD = P.KVALK
+     WHERE P.BANK_ID = p_BANK_ID AND P.RESIDENT_ID = p_RESIDENT_ID AND P.PS_ID = p_PS_ID;
+    SELECT IFNULL((SELECT SUM(SUMK) FROM OPLATA WHERE BANK_ID = p_BANK_ID AND RESIDENT_ID = p_RESIDENT_ID
+                   AND PS_ID = p_PS_ID), 0) AS SUM_PLAT,
+           IFNULL((SELECT SUM(S.SUMK) FROM SPR_CONFIRM C JOIN SPR_CONFIRM_STR S ON S.SPR_ID = C.SPR_ID
+                   WHERE C.BANK_ID = p_BANK_ID AND C.RESIDENT_ID = p_RESIDENT_ID AND C.PS_ID = p_PS_ID), 0) AS SUM_DOC;
+    SELECT D_PLAT, DIRECTION, KODOP, VALP, SUMP, VALK, SUMK
+      FROM OPLATA WHERE BANK_ID = p_BANK_ID AND RESIDENT_ID = p_RESIDENT_ID AND PS_ID = p_PS_ID
+     ORDER BY D_PLAT, OPLATA_ID;
+    SELECT C.SPR_ID, C.D_PRED, S.NPP, S.N_GTD, S.D_DOC, S.KODD, S.VALP, S.SUMP, S.VALK, S.SUMK
+      FROM SPR_CONFIRM C JOIN SPR_CONFIRM_STR S ON S.SPR_ID = C.SPR_ID
+     WHERE C.BANK_ID = p_BANK_ID AND C.RESIDENT_ID = p_RESIDENT_ID AND C.PS_ID = p_PS_ID
+     ORDER BY C.D_PRED, C.SPR_ID, S.NPP;
+END //
+
+DELIMITER ;

@@ -1,0 +1,102 @@
+-- Registered certificates as the client sees them on the site (001: SPD.aspx, SVO.aspx, SRF.aspx and their
+-- detail pages): read-only views of SPR_CONFIRM, SPR_VAL_OPR, SPR_RUB and their lines, which the operator's
+-- acceptance in 003 fills. Lists: SPR_ID + NAME_SPR, filtered by presentation date D_PRED, sorted by it.
+DELIMITER //
+
+-- The client's deal passports for the SPD passport list: PS_ID, PRIZ (shown: number and count of certificates), N_PS.
+DROP PROCEDURE IF EXISTS W3_LIST_PS_SPR_CONFIRM //
+CREATE PROCEDURE W3_LIST_PS_SPR_CONFIRM(IN p_BANK_ID INT, IN p_RESIDENT_ID INT)
+BEGIN
+    SELECT P.PS_ID,
+           CONCAT(P.N_PS, ' (справок: ', (SELECT COUNT(*) FROM SPR_CONFIRM C WHERE C.BANK_ID = P.BANK_ID
+                  AND C.RESIDENT_ID = P.RESIDENT_ID AND C.PS_ID = P.PS_ID), ')') AS PRIZ,
+           P.N_PS
+      FROM PS P
+     WHERE P.BANK_ID = p_BANK_ID AND P.RESIDENT_ID = p_RESIDENT_ID
+     ORDER BY P.N_PS;
+END //
+
+-- Certificates of supporting documents of one passport, presented between the dates given (NULL = no bound).
+DROP PROCEDURE IF EXISTS W3_LIST_SPR_CONFIRM //
+CREATE PROCEDURE W3_LIST_SPR_CONFIRM(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT,
+    IN p_D_PRED_BEG DATETIME, IN p_D_PRED_END DATETIME, IN p_SORT_DIRECTION CHAR(4))
+BEGIN
+    SELECT SPR_ID, CONCAT('№ ', SPR_ID, ' от ', DATE_FORMAT(D_PRED, '%d.%m.%Y')) AS NAME_SPR
+      FROM SPR_CONFIRM
+     WHERE BANK_ID = p_BANK_ID AND RESIDENT_ID = p_RESIDENT_ID AND PS_ID = p_PS_ID
+       AND (p_D_PRED_BEG IS NULL OR D_PRED >= DATE(p_D_PRED_BEG))
+       AND (p_D_PRED_END IS NULL OR D_PRED <= DATE(p_D_PRED_END))
+     ORDER BY IF(TRIM(p_SORT_DIRECTION) = 'ASC', D_PRED, NULL) ASC, IF(TRIM(p_SORT_DIRECTION) = 'ASC', SPR_ID, NULL) ASC,
+              D_PRED DESC, SPR_ID DESC;
+END //
+
+-- Lines (supporting documents) of one certificate of the passport, with the certificate's name and passport number.
+DROP PROCEDURE IF EXISTS W3_SPR_CONFIRM_SELECT //
+CREATE PROCEDURE W3_SPR_CONFIRM_SELECT(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT, IN p_SPR_ID INT)
+BEGIN
+    SELECT S.NPP, S.N_GTD, S.D_DOC, S.KODD, S.SUMP, S.VALP, S.SUMK, S.VALK, S.TYPE, S.KOR, S.PRIM_CLIENT,
+           CONCAT('№ ', C.SPR_ID, ' от ', DATE_FORMAT(C.D_PRED, '%d.%m.%Y')) AS NAME_SPR, P.N_PS
+      FROM SPR_CONFIRM C
+      JOIN SPR_CONFIRM_STR S ON S.SPR_ID = C.SPR_ID
+      LEFT JOIN PS P ON P.PS_ID = C.PS_ID
+     WHERE C.BANK_ID = p_BANK_ID AND C.RESIDENT_ID = p_RESIDENT_ID AND C.PS_ID = p_PS_ID AND C.SPR_ID = p_SPR_ID
+     ORDER BY S.NPP;
+END //
+
+-- Certificates of currency operations of the client, presented between the dates given.
+DROP PROCEDURE IF EXISTS W3_LIST_SPR_VAL_OPR //
+CREATE PROCEDURE W3_LIST_SPR_VAL_OPR(IN p_BANK_ID INT, IN p_RESIDENT_ID INT,
+    IN p_D_PRED_BEG DATETIME, IN p_D_PRED_END DATETIME, IN p_SORT_DIRECTION CHAR(4))
+BEGIN
+    SELECT SPR_ID, CONCAT('№ ', SPR_ID, ' от ', DATE_FORMAT(D_PRED, '%d.%m.%Y')) AS NAME_SPR
+      FROM SPR_VAL_OPR
+     WHERE BANK_ID = p_BANK_ID AND RESIDENT_ID = p_RESIDENT_ID
+       AND (p_D_PRED_BEG IS NULL OR D_PRED >= DATE(p_D_PRED_BEG))
+       AND (p_D_PRED_END IS NULL OR D_PRED <= DATE(p_D_PRED_END))
+     ORDER BY IF(TRIM(p_SORT_DIRECTION) = 'ASC', D_PRED, NULL) ASC, IF(TRIM(p_SORT_DIRECTION) = 'ASC', SPR_ID, NULL) ASC,
+              D_PRED DESC, SPR_ID DESC;
+END //
+
+-- Lines (operations) of one certificate of currency operations.
+DROP PROCEDURE IF EXISTS W3_SPR_VAL_OPR //
+CREATE PROCEDURE W3_SPR_VAL_OPR(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_SPR_ID INT)
+BEGIN
+    SELECT S.NPP, S.N_UVED, S.D_SPR, H.N_SCHET, S.DIRECTION, S.KODOP, S.SUMP, S.VALP, P.N_PS, S.SUMK, S.VALK,
+           S.PRIM_CLIENT, CONCAT('№ ', C.SPR_ID, ' от ', DATE_FORMAT(C.D_PRED, '%d.%m.%Y')) AS NAME_SPR
+      FROM SPR_VAL_OPR C
+      JOIN SPR_VAL_OPR_STR S ON S.SPR_ID = C.SPR_ID
+      LEFT JOIN SCHET H ON H.SCHET_ID = S.SCHET_ID
+      LEFT JOIN PS P ON P.PS_ID = S.PS_ID
+     WHERE C.BANK_ID = p_BANK_ID AND C.RESIDENT_ID = p_RESIDENT_ID AND C.SPR_ID = p_SPR_ID
+     ORDER BY S.NPP;
+END //
+
+-- Certificates of receipts of roubles of the client, presented between the dates given.
+DROP PROCEDURE IF EXISTS W3_LIST_SPR_RUB //
+CREATE PROCEDURE W3_LIST_SPR_RUB(IN p_BANK_ID INT, IN p_RESIDENT_ID INT,
+    IN p_D_PRED_BEG DATETIME, IN p_D_PRED_END DATETIME, IN p_SORT_DIRECTION CHAR(4))
+BEGIN
+    SELECT SPR_ID, CONCAT('№ ', SPR_ID, ' от ', DATE_FORMAT(D_PRED, '%d.%m.%Y')) AS NAME_SPR
+      FROM SPR_RUB
+     WHERE BANK_ID = p_BANK_ID AND RESIDENT_ID = p_RESIDENT_ID
+       AND (p_D_PRED_BEG IS NULL OR D_PRED >= DATE(p_D_PRED_BEG))
+       AND (p_D_PRED_END IS NULL OR D_PRED <= DATE(p_D_PRED_END))
+     ORDER BY IF(TRIM(p_SORT_DIRECTION) = 'ASC', D_PRED, NULL) ASC, IF(TRIM(p_SORT_DIRECTION) = 'ASC', SPR_ID, NULL) ASC,
+              D_PRED DESC, SPR_ID DESC;
+END //
+
+-- Lines (receipts) of one certificate of receipts of roubles.
+DROP PROCEDURE IF EXISTS W3_SPR_RUB //
+CREATE PROCEDURE W3_SPR_RUB(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_SPR_ID INT)
+BEGIN
+    SELECT S.NPP, S.D_ZACH, H.N_SCHET, S.KODOP, S.SUM_RUB, P.N_PS, S.SUM_VALK, S.VALK, S.PRIM_CLIENT,
+           CONCAT('№ ', C.SPR_ID, ' от ', DATE_FORMAT(C.D_PRED, '%d.%m.%Y')) AS NAME_SPR
+      FROM SPR_RUB C
+      JOIN SPR_RUB_STR S ON S.SPR_ID = C.SPR_ID
+      LEFT JOIN SCHET H ON H.SCHET_ID = S.SCHET_ID
+      LEFT JOIN PS P ON P.PS_ID = S.PS_ID
+     WHERE C.BANK_ID = p_BANK_ID AND C.RESIDENT_ID = p_RESIDENT_ID AND C.SPR_ID = p_SPR_ID
+     ORDER BY S.NPP;
+END //
+
+DELIMITER ;
