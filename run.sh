@@ -20,8 +20,10 @@ run_tests() {
   web
   local runner; runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
   local rc=0
+  rm -f "$RUN/results.xml"
   mono "$runner" tests/bin/Tests.dll -noappdomain -parallel none -xml "$RUN/results.xml" || rc=$?
   # the plain closing line: N passed, N failed
+  [ -f "$RUN/results.xml" ] || { echo "the test runner wrote no results" >&2; return 1; }
   sed -n 's/.*<assembly .* passed="\([0-9]*\)" failed="\([0-9]*\)".*/\1 passed, \2 failed/p' "$RUN/results.xml"
   return $rc
 }

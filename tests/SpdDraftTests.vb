@@ -55,7 +55,7 @@ Public Class SpdDraftTests
         Assert.Contains("GTD-MARCH", s.Html)
         Assert.Contains("ОТКЛОНЁН", s.Html)
         Assert.Contains("<b>есть</b>", s.Html)
-        Assert.Contains("Отметка операциониста: '' Нет даты ГТД ''", s.Html)
+        Assert.Contains("Отметка операциониста: &#39;&#39; Нет даты ГТД", s.Html)
         Assert.Contains("Иванов И.И.", s.Html)
         Assert.Contains("05.03.2024 9:07:05", s.Html)
         Assert.DoesNotContain("value=""Передать в банк""", s.Html)
@@ -130,7 +130,7 @@ Public Class SpdDraftTests
         s.Get("SPDPro.aspx")
         s.Click("BtAddSpr")
         Db.Sql(String.Format("UPDATE W3_SPR_CONFIRM_PROJECT SET STATUS = '{0}' WHERE SPR_ID_PROJECT = {1}", statusMeanwhile, draft))
-        s.Click("BtSave", "NPP", npp, "Data", "010224", "DDKodDoc", "04", "KodValD", valp, "SumD", "5", "SumK", "5")
+        s.Click("BtSave", "NPP", npp, "Data", "010224", "DDKodDoc", "04", "KodValD", valp, "SumD", "5", "SumK", If(valp = "840", "5", "6"))
         Assert.Contains(message, s.Html)
         Assert.Equal("1", Db.Sql("SELECT COUNT(*) FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
     End Sub
@@ -161,6 +161,8 @@ Public Class SpdDraftTests
         s.Click("BtDelete", "Priz_Delete", "1")
         Assert.Contains("Проект справки был успешно удалён из базы данных.", s.Html)
         Assert.Contains("Список проектов справок (0)", s.Html)
+        Assert.Contains(">Список ПС (1)<", s.Html)
+        Assert.Contains(ps & "/0001/0001/1/1 (проектов: 0)", s.Html)
         Assert.Equal("", Status(draft))
     End Sub
 

@@ -143,9 +143,8 @@ Public Class SPDPro
                 DDListPS.Visible = False
             Else
                 lbListPS.Visible = True
-                ' This appends to the label, so each call adds another count suffix to whatever
-                ' text it already holds.
-                lbListPS.Text += " (" + mytable_cl.Rows.Count.ToString + ")"
+                ' The label is set whole, so a reload after a delete does not add a second count.
+                lbListPS.Text = "Список ПС (" + mytable_cl.Rows.Count.ToString + ")"
                 DDListPS.Visible = True
                 Me.DDListPS.DataValueField = "PS_ID"
                 Me.DDListPS.DataTextField = "PRIZ"

@@ -94,7 +94,7 @@ Module Common
         End Try
         If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then
             Beep()
-            MsgBox("Неверное Имя или Пароль пользователя.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Сообщение об ошибке")
+            MsgBox("Неверное Имя или Пароль пользователя.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Регистрация Пользователя")
             Return 8
         End If
         With ds.Tables(0).Rows(0)

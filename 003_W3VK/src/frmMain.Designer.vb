@@ -83,6 +83,7 @@ Partial Public Class FrmMain
     Friend WithEvents StatusBarPanel4 As System.Windows.Forms.StatusBarPanel
     Friend WithEvents MnuExit As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MnFindInCol, MenuFindGTD, MnuConnection, MnuSort, MnuCalendar As System.Windows.Forms.MenuItem
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(FrmMain))
@@ -93,6 +94,11 @@ Partial Public Class FrmMain
         Me.MnuSPR_CONFIRM = New System.Windows.Forms.MenuItem
         Me.MnuReceiptCurrency = New System.Windows.Forms.MenuItem
         Me.MenuItem1 = New System.Windows.Forms.MenuItem
+        Me.MnFindInCol = New System.Windows.Forms.MenuItem
+        Me.MenuFindGTD = New System.Windows.Forms.MenuItem
+        Me.MnuConnection = New System.Windows.Forms.MenuItem
+        Me.MnuSort = New System.Windows.Forms.MenuItem
+        Me.MnuCalendar = New System.Windows.Forms.MenuItem
         Me.MnuExit = New System.Windows.Forms.MenuItem
         Me.MnuTuner = New System.Windows.Forms.MenuItem
         Me.MnuUpolnomb = New System.Windows.Forms.MenuItem
@@ -167,7 +173,7 @@ Partial Public Class FrmMain
         'MnuDocuments
         '
         Me.MnuDocuments.Index = 0
-        Me.MnuDocuments.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuAllInform, Me.MenuItem1, Me.MnuExit})
+        Me.MnuDocuments.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuAllInform, Me.MnFindInCol, Me.MenuFindGTD, Me.MenuItem1, Me.MnuExit})
         Me.MnuDocuments.Text = "Проекты документов"
         '
         'MnuAllInform
@@ -190,27 +196,31 @@ Partial Public Class FrmMain
         '
         Me.MnuReceiptCurrency.Index = 2
         Me.MnuReceiptCurrency.Text = "Проекты справок о поступлении валюты РФ"
+        Me.MnFindInCol.Text = "Поиск по контексту в текущей колонке"
+        Me.MenuFindGTD.Text = "Глобальный поиск проекта Подтверждающего документа"
         '
         'MenuItem1
         '
-        Me.MenuItem1.Index = 1
+        Me.MenuItem1.Index = 3
         Me.MenuItem1.Text = "-"
         '
         'MnuExit
         '
-        Me.MnuExit.Index = 2
+        Me.MnuExit.Index = 4
         Me.MnuExit.Text = "Выход"
         '
         'MnuTuner
         '
         Me.MnuTuner.Index = 1
-        Me.MnuTuner.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuUpolnomb})
+        Me.MnuTuner.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuUpolnomb, Me.MnuConnection, Me.MnuSort})
         Me.MnuTuner.Text = "Настройка"
         '
         'MnuUpolnomb
         '
         Me.MnuUpolnomb.Index = 0
         Me.MnuUpolnomb.Text = "Учетная информация"
+        Me.MnuConnection.Text = "Параметры для соединения с базой данных"
+        Me.MnuSort.Text = "Критерии сортировки"
         '
         'MnuWindow
         '
@@ -241,12 +251,13 @@ Partial Public Class FrmMain
         'MenuItem6
         '
         Me.MenuItem6.Index = 3
-        Me.MenuItem6.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuAbout})
+        Me.MenuItem6.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuCalendar, Me.mnuAbout})
         Me.MenuItem6.Text = "Справка"
+        Me.MnuCalendar.Text = "Календарь"
         '
         'mnuAbout
         '
-        Me.mnuAbout.Index = 0
+        Me.mnuAbout.Index = 1
         Me.mnuAbout.Text = "О программе"
         '
         'ToolBar1

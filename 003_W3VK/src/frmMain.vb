@@ -22,6 +22,7 @@ Public Class FrmMain
     Private FFrmSPR_RUB As New FrmSPR_RUB
 
     Private FFrmFindInCol As New FrmFindInCol
+    Private FFrmVAL_OPR_Sort As New FrmVAL_OPR_Sort
 
     ''' <summary>
     ''' These shared copies let other forms reach the toolbar buttons. FrmMain_Load swaps them for
@@ -414,7 +415,7 @@ Public Class FrmMain
         frm.ShowDialog()
     End Sub
 
-    Private Sub MnFindInCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MnFindInCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnFindInCol.Click
         Dim frm As New FrmFindInCol
         frm.ShowDialog()
     End Sub
@@ -425,7 +426,7 @@ Public Class FrmMain
     Private Sub MnuFiltr_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MenuFindGTD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuFindGTD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFindGTD.Click
         Dim frm As New FrmFindConfirm
         frm.ShowDialog()
     End Sub
@@ -440,6 +441,20 @@ Public Class FrmMain
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuUpolnomb.Click
         Dim frm As New FrmUpolnomb
+        frm.ShowDialog()
+    End Sub
+
+    Private Sub MnuConnection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuConnection.Click
+        Dim frm As New FrmConnection
+        frm.ShowDialog()
+    End Sub
+
+    Private Sub MnuSort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuSort.Click
+        FFrmVAL_OPR_Sort.ShowDialog()
+    End Sub
+
+    Private Sub MnuCalendar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuCalendar.Click
+        Dim frm As New FrmCalendar
         frm.ShowDialog()
     End Sub
 

@@ -1,0 +1,79 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="SRFPro.aspx.vb" Inherits="ClientBank.SRFPro" %>
+<%@ Register TagPrefix="cb" TagName="Nav" Src="Nav.ascx" %>
+<!DOCTYPE HTML PUBLIC "-//W3C//DTD HTML 4.0 Transitional//EN">
+<html>
+<head>
+<meta http-equiv="Content-Type" content="text/html; charset=utf-8">
+<title>Проекты справок о поступлении валюты РФ</title>
+<script type="text/javascript">
+function Delete_Click() {
+  document.Frm.Priz_Delete.value = confirm("Удалить проект справки?") ? "1" : "0";
+}
+</script>
+</head>
+<body>
+<cb:Nav runat="server" />
+<form id="Frm" method="post" runat="server">
+<input type="hidden" name="Priz_Delete" value="0">
+<h3>Проекты справок о поступлении валюты РФ</h3>
+<table id="TblListSPD" runat="server">
+<tr><td><asp:Label id="lbListSPD" runat="server" /></td>
+<td><asp:DropDownList id="DDListSPD" runat="server" AutoPostBack="True" />
+<asp:HyperLink id="HLDetailSPD" runat="server" NavigateUrl="SRFProDetail.aspx" Target="_blank" Text="Просмотр и печать проекта справки" /></td></tr>
+</table>
+<div id="pTxt" runat="server"><asp:Label id="Txt" runat="server" />
+<asp:HyperLink id="HLHelp" runat="server" NavigateUrl="SRFPro_H.aspx" Text="Помощь" /></div>
+<p><asp:Button id="BtAddPro" runat="server" Text="Новый проект справки" />
+<asp:Button id="BtAddSpr" runat="server" Text="Добавить поступление" />
+<asp:Button id="BtEndVvod" runat="server" Text="Передать в банк" />
+<asp:Button id="BtDelete" runat="server" Text="Удалить проект" /></p>
+<div id="tblStatusPro" runat="server">
+Статус проекта: <asp:Label id="LblStatus" runat="server" /><br>
+Отметки операциониста: <asp:Label id="LblZamech" runat="server" /><br>
+Операционист: <asp:Label id="LblStatusOper" runat="server" /> <asp:Label id="LblStatusOperDol" runat="server" /><br>
+Дата рассмотрения: <asp:Label id="LblStatusDate" runat="server" /><br>
+Номер справки: <asp:Label id="LblNewNSpr" runat="server" />
+</div>
+<p><asp:Label id="ErrTxt" runat="server" /></p>
+<asp:Label id="txtHit" runat="server" />
+<asp:DataGrid id="grdPS" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="10" CellPadding="3" BorderWidth="1">
+<PagerStyle Mode="NumericPages" />
+<HeaderStyle Font-Bold="True" />
+<Columns>
+<asp:TemplateColumn><ItemTemplate><asp:HyperLink id="HLDetail" runat="server" Text="Открыть" /></ItemTemplate></asp:TemplateColumn>
+<asp:BoundColumn DataField="NPP" HeaderText="№ п/п" />
+<asp:BoundColumn DataField="D_ZACH" HeaderText="Дата зачисления" DataFormatString="{0:dd.MM.yyyy}" />
+<asp:BoundColumn DataField="N_SCHET" HeaderText="Номер счёта" />
+<asp:BoundColumn DataField="KODOP" HeaderText="Код вида валютной операции" />
+<asp:BoundColumn DataField="SUM_RUB" HeaderText="Сумма в рублях" DataFormatString="{0:0.00}" />
+<asp:BoundColumn DataField="N_PS" HeaderText="Паспорт сделки" />
+<asp:BoundColumn DataField="VALK" HeaderText="Валюта цены контракта" />
+<asp:BoundColumn DataField="STATUS" Visible="False" />
+<asp:BoundColumn DataField="PRIM_OPER" Visible="False" />
+<asp:BoundColumn DataField="SUM_VALK" HeaderText="Сумма в валюте цены контракта" DataFormatString="{0:0.00}" />
+<asp:BoundColumn DataField="PRIM_CLIENT" HeaderText="Примечание" />
+</Columns>
+</asp:DataGrid>
+<div id="pFlt" runat="server"><a name="1"></a>
+<h4>Фильтр и сортировка</h4>
+Дата создания проекта с <asp:TextBox id="DataS" runat="server" Columns="6" MaxLength="6" />
+по <asp:TextBox id="DataPo" runat="server" Columns="6" MaxLength="6" /> (ДДММГГ)<br>
+Статус проекта:
+<asp:DropDownList id="DDStatusPro" runat="server">
+<asp:ListItem Value="">Все</asp:ListItem>
+<asp:ListItem Value="WF">В работе (первичный)</asp:ListItem>
+<asp:ListItem Value="WS">В работе (повторный)</asp:ListItem>
+<asp:ListItem Value="F">Первичный</asp:ListItem>
+<asp:ListItem Value="S">Повторный</asp:ListItem>
+<asp:ListItem Value="N">Отклонён</asp:ListItem>
+<asp:ListItem Value="A">Принят</asp:ListItem>
+</asp:DropDownList><br>
+<a name="2"></a>Сортировка по дате создания:
+<asp:RadioButton id="ASC" runat="server" GroupName="Sort" Text="по возрастанию" />
+<asp:RadioButton id="DESC" runat="server" GroupName="Sort" Text="по убыванию" /><br>
+<asp:Button id="BtFlt" runat="server" Text="Применить" /><br>
+<asp:Label id="ErrFlt" runat="server" CssClass="TextRed" />
+</div>
+</form>
+</body>
+</html>

@@ -1,0 +1,253 @@
+' Drafts of certificates of receipts of roubles (SRFPro, SRFProEdit, SRFProDetail), through the started site.
+Public Class SrfDraftTests
+    Private u As WebUser
+    Private schet, usd, ps As Integer
+
+    ''' <summary>A fresh web user with a rouble and a dollar account and a deal passport (contract currency 840), signed in.</summary>
+    Private Function SignIn() As Site
+        u = Db.NewWebUser()
+        schet = Db.NewId() : usd = Db.NewId() : ps = Db.NewId()
+        Db.Sql(String.Format("INSERT IGNORE INTO VALW VALUES ('840', 'Доллар США'), ('978', 'Евро'), ('643', 'Российский рубль');" &
+            "INSERT IGNORE INTO VIDOP VALUES ('01010', 'Расчеты резидентов'), ('10100', 'Авансовый платеж');" &
+            "INSERT INTO SCHET (SCHET_ID, BANK_ID, RESIDENT_ID, N_SCHET, KVAL) VALUES ({0}, {3}, {4}, '40702810{0}', '810')," &
+            "({1}, {3}, {4}, '40702840{1}', '840');" &
+            "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({2}, {3}, {4}, '{2}/0001/0001/1/0', '1', '840');",
+            schet, usd, ps, u.BankId, u.ResidentId))
+        Dim s As New Site()
+        s.Get("main.aspx")
+        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        Return s
+    End Function
+
+    ''' <summary>Inserts a draft (status, creation date) with lines (NPP, PRIM_CLIENT, PRIM_OPER); answers its id.</summary>
+    Private Function NewDraft(ByVal status As String, ByVal created As String, ByVal ParamArray lines() As String) As String
+        Dim sql As String = String.Format("INSERT INTO W3_SPR_RUB_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) " &
+            "VALUES ({0}, {1}, '{2}', '{3}'); SET @d = LAST_INSERT_ID();", u.BankId, u.ResidentId, status, created)
+        For Each line In lines
+            sql &= "INSERT INTO W3_SPR_RUB_PROJECT_STR (SPR_ID_PROJECT, NPP, PRIM_CLIENT, PRIM_OPER, SCHET_ID, D_ZACH, KODOP, SUM_RUB, PS_ID, VALK, SUM_VALK) " &
+                   "VALUES (@d, " & line & ", " & schet & ", '2024-02-01', '10100', 5000, " & ps & ", '840', 50);"
+        Next
+        Return Db.Sql(sql & "SELECT @d;")
+    End Function
+
+    Private Function Status(ByVal draft As String) As String
+        Return Db.Sql("SELECT STATUS FROM W3_SPR_RUB_PROJECT WHERE SPR_ID_PROJECT = " & draft)
+    End Function
+
+    Private Function Lines(ByVal draft As String) As String
+        Return Db.Sql("SELECT COUNT(*) FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft)
+    End Function
+
+    ''' <summary>Fields of a valid receipt line for SRFProEdit.aspx, changed by the pairs given.</summary>
+    Private Function Fields(ByVal ParamArray changes() As String) As String()
+        Dim f As New List(Of String) From {"DDSchet", schet.ToString(), "NPP", "1", "Data", "010224", "DDKodValOper", "01010",
+            "SumD", "7300,50", "DDNPS", ps.ToString(), "KodValK", "840", "SumK", "80,25", "PrimCl", "выручка"}
+        For i = 0 To changes.Length - 2 Step 2
+            f(f.IndexOf(changes(i)) + 1) = changes(i + 1)
+        Next
+        Return f.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub List_filters_by_dates_and_status_and_shows_lines_and_status_panel()
+        Dim s = SignIn()
+        Dim march = NewDraft("N", "2024-03-01 10:00", "1, 'R-MARCH', 'Нет договора'", "2, 'R-MARCH-2', NULL")
+        Db.Sql("INSERT INTO SPR_RUB (BANK_ID, RESIDENT_ID, D_PRED, SPR_ID_PROJECT) VALUES (" & u.BankId & ", " & u.ResidentId & ", '2024-03-06', " & march & ");" &
+               "UPDATE W3_SPR_RUB_PROJECT SET UPOLNOMB_FIO = 'Петров П.П.', UPOLNOMB_DOL = 'экономист', " &
+               "UPOLNOMB_DATE = '2024-03-05 09:07:05', SPR_ID = LAST_INSERT_ID() WHERE SPR_ID_PROJECT = " & march)
+        Dim may = NewDraft("WF", "2024-05-01 10:00", "1, 'R-MAY', NULL")
+        s.Get("SRFPro.aspx")
+        Assert.Contains("Список проектов справок (2)", s.Html)
+        Assert.Contains("R-MAY", s.Html)
+        Assert.Contains("В РАБОТЕ (первичный)", s.Html)
+        Assert.Contains("value=""Передать в банк""", s.Html)
+        Assert.Contains("SRFProEdit.aspx?NPP=1", s.Html)
+        Assert.Contains("href=""SRFPro_H.aspx""", s.Html)
+        s.Click("BtFlt", "DataS", "010224", "DataPo", "010324")
+        Assert.Contains("Фильтр включен", s.Html)
+        Assert.Contains("Список проектов справок (1)", s.Html)
+        Assert.Contains("№ " & march & " от 01.03.2024", s.Html)
+        Assert.Contains("Найдено всего поступлений валюты РФ по текущему проекту справки: 2", s.Html)
+        Assert.Contains("ОТКЛОНЁН", s.Html)
+        Assert.Contains("<b>есть</b>", s.Html)
+        Assert.Contains("Отметка операциониста: &#39;&#39; Нет договора &#39;&#39;", s.Html)
+        Assert.Contains("Петров П.П.", s.Html)
+        Assert.Contains("05.03.2024 9:07:05", s.Html)
+        Assert.Contains("от 06.03.2024", s.Html)
+        Assert.DoesNotContain("value=""Передать в банк""", s.Html)
+        s.Click("BtFlt", "DataS", "", "DataPo", "", "DDStatusPro", "WF")
+        Assert.Contains("Список проектов справок (1)", s.Html)
+        Assert.Contains("№ " & may & " от 01.05.2024", s.Html)
+        s.Click("BtFlt", "DataPo", "310224", "DDStatusPro", "")
+        Assert.Contains("Ошибка! Дата представления справки ''по'' должна быть по формату ДДММГГ !", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub New_draft_starts_with_its_first_receipt_on_a_rouble_account()
+        Dim s = SignIn()
+        s.Get("SRFPro.aspx")
+        Assert.Contains("Данных не найдено!", s.Html)
+        s.Click("BtAddPro")
+        Assert.Contains("Ввод нового проекта справки о поступлении валюты РФ", s.Html)
+        Assert.Contains("40702810" & schet, s.Html)
+        Assert.DoesNotContain("40702840" & usd, s.Html)
+        s.Click("BtSave", Fields())
+        Assert.Contains("Проект справки успешно добавлен в базу данных", s.Html)
+        Assert.Contains("Корректировка поступления валюты РФ проекта справки", s.Html)
+        Dim draft = Db.Sql("SELECT SPR_ID_PROJECT FROM W3_SPR_RUB_PROJECT WHERE BANK_ID = " & u.BankId)
+        Assert.Equal("WF", Status(draft))
+        Assert.Equal(String.Join(vbTab, "1", schet, "2024-02-01", "01010", "7300.50", ps, "840", "80.25", "выручка"),
+            Db.Sql("SELECT NPP, SCHET_ID, D_ZACH, KODOP, SUM_RUB, PS_ID, VALK, SUM_VALK, PRIM_CLIENT " &
+                   "FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        ' the saved line reloads: the currency's name, and the values chosen again in the lists
+        Assert.Contains("Доллар США", s.Html)
+        Assert.Contains("value=""7300,50""", s.Html)
+        Assert.Matches("<option selected=""selected"" value=""01010"">", s.Html)
+        Assert.Matches("<option selected=""selected"" value=""" & ps & """>", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Second_receipt_is_added_to_the_current_draft_on_its_account_and_close_goes_back_to_the_list()
+        Dim s = SignIn()
+        Dim draft = NewDraft("F", "2024-03-01 10:00", "1, 'R-1', NULL")
+        s.Get("SRFPro.aspx")
+        s.Click("BtAddSpr")
+        Assert.Contains("Ввод нового поступления валюты РФ проекта справки", s.Html)
+        Assert.Contains("№ " & draft & " от 01.03.2024", s.Html)
+        Assert.Matches("<option selected=""selected"" value=""" & schet & """>", s.Html)
+        s.Click("BtSave", Fields("NPP", "2", "PrimCl", "R-2"))
+        Assert.Contains("Поступление валюты РФ проекта справки успешно добавлено в базу данных", s.Html)
+        Assert.Equal("2", Lines(draft))
+        Assert.Equal("WF", Status(draft))
+        s.Click("BtClose", "Priz_Delete", "1")
+        Assert.EndsWith("SRFPro.aspx", s.Url)
+        Assert.Contains("R-2", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Receipt_is_edited_and_renumbered_and_the_rejected_draft_goes_back_in_work()
+        Dim s = SignIn()
+        Dim draft = NewDraft("N", "2024-03-01 10:00", "1, 'R-1', NULL")
+        s.Get("SRFPro.aspx")
+        s.Get("SRFProEdit.aspx?NPP=1")
+        Assert.Contains("Корректировка поступления валюты РФ проекта справки", s.Html)
+        Assert.Contains("value=""01.02.2024""", s.Html)
+        Assert.Contains("value=""5000,00""", s.Html)
+        Assert.Contains("value=""50,00""", s.Html)
+        s.Click("BtSave", "NPP", "5", "SumD", "5100,5", "Priz_Changes", "1")
+        Assert.Contains("Изменения успешно записаны в базу данных.", s.Html)
+        Assert.Equal(String.Join(vbTab, "5", "5100.50", "10100", "R-1"), Db.Sql("SELECT NPP, SUM_RUB, KODOP, PRIM_CLIENT FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("WS", Status(draft))
+    End Sub
+
+    <Fact>
+    Public Sub Detail_page_shows_the_drafts_receipts()
+        Dim s = SignIn()
+        Dim draft = NewDraft("WF", "2024-03-01 10:00", "1, 'R-DETAIL-1', NULL", "2, 'R-DETAIL-2', NULL")
+        s.Get("SRFPro.aspx")
+        Assert.Contains("href=""SRFProDetail.aspx""", s.Html)
+        s.Get("SRFProDetail.aspx")
+        Assert.Contains("№ " & draft & " от 01.03.2024", s.Html)
+        Assert.Contains("R-DETAIL-1", s.Html)
+        Assert.Contains("R-DETAIL-2", s.Html)
+        Assert.Contains("40702810" & schet, s.Html)
+        Assert.Contains(ps & "/0001/0001/1/0", s.Html)
+    End Sub
+
+    <Theory>
+    <InlineData("Data", "320124", "Ошибка! Неверная Дата зачисления! Формат даты: ДДММГГ")>
+    <InlineData("SumD", "сто", "Ошибка! Неверная Сумма платежа в рублях! Разделитель дробной части - запятая.")>
+    <InlineData("DDNPS", "-1", "Ошибка! Необходимо выбрать Номер Паспорта сделки!")>
+    <InlineData("KodValK", "643", "Ошибка! Разные значения суммы платежа в рублях и в валюте цены контракта при одинаковых валютах!")>
+    Public Sub Invalid_line_is_refused_with_the_pages_message(ByVal field As String, ByVal value As String, ByVal message As String)
+        Dim s = SignIn()
+        s.Get("SRFProEdit.aspx?NewProject=1")
+        s.Click("BtSave", Fields(field, value))
+        Assert.Contains(message, s.Html)
+        Assert.Contains("Сохранить невозможно!", s.Html)
+        Assert.Equal("0", Db.Sql("SELECT COUNT(*) FROM W3_SPR_RUB_PROJECT WHERE BANK_ID = " & u.BankId))
+    End Sub
+
+    <Theory>
+    <InlineData("KodValK", "002", "Ошибка! Код валюты цены контракта не найден в справочнике!")>
+    <InlineData("KodValK", "978", "Ошибка! Указанный Код валюты цены контракта не совпадает с кодом валюты цены контракта, указанным в Паспорте сделки!")>
+    <InlineData("NPP", "1", "Ошибка! Дублирование порядковых номеров строк в справке!")>
+    Public Sub Procedure_refuses_a_line_with_its_return_code(ByVal field As String, ByVal value As String, ByVal message As String)
+        Dim s = SignIn()
+        Dim draft = NewDraft("WF", "2024-03-01 10:00", "1, 'R-1', NULL")
+        s.Get("SRFPro.aspx")
+        s.Click("BtAddSpr")
+        s.Click("BtSave", Fields("NPP", "2", field, value))
+        Assert.Contains(message, s.Html)
+        Assert.Equal("1", Lines(draft))
+    End Sub
+
+    <Fact>
+    Public Sub Unknown_operation_code_and_accepted_draft_are_refused()
+        Dim s = SignIn()
+        Dim code = (20000 + Db.NewId() Mod 10000).ToString()
+        Db.Sql("INSERT IGNORE INTO VIDOP VALUES ('" & code & "', 'Код теста')")
+        Dim draft = NewDraft("WF", "2024-03-01 10:00", "1, 'R-1', NULL")
+        s.Get("SRFPro.aspx")
+        s.Get("SRFProEdit.aspx?NPP=1")
+        Db.Sql("DELETE FROM VIDOP WHERE KOD = '" & code & "'")
+        s.Click("BtSave", Fields("DDKodValOper", code))
+        Assert.Contains("Ошибка! Код вида валютной операции не найден в справочнике!", s.Html)
+        Db.Sql("UPDATE W3_SPR_RUB_PROJECT SET STATUS = 'A' WHERE SPR_ID_PROJECT = " & draft)
+        s.Click("BtSave", Fields())
+        Assert.Contains("Ошибка! Проект справки имеет статус ''ПРИНЯТ'', внесение изменений запрещено!", s.Html)
+        Assert.DoesNotContain("value=""Сохранить""", s.Html)
+        Assert.Equal("10100", Db.Sql("SELECT KODOP FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+    End Sub
+
+    <Fact>
+    Public Sub Line_is_deleted_after_confirmation_and_a_line_gone_meanwhile_cannot_be()
+        Dim s = SignIn()
+        Dim draft = NewDraft("S", "2024-03-01 10:00", "1, 'R-1', NULL", "2, 'R-2', NULL")
+        s.Get("SRFPro.aspx")
+        s.Get("SRFProEdit.aspx?NPP=2")
+        s.Click("BtDelete", "Priz_Delete", "0")
+        Assert.Equal("2", Lines(draft))
+        s.Click("BtDelete", "Priz_Delete", "1")
+        Assert.EndsWith("SRFPro.aspx", s.Url)
+        Assert.Equal("1", Lines(draft))
+        Assert.Equal("WS", Status(draft))
+        s.Get("SRFProEdit.aspx?NPP=1")
+        Db.Sql("DELETE FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft)
+        s.Click("BtDelete", "Priz_Delete", "1")
+        Assert.Contains("Ошибка! Невозможно удалить запись!", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Draft_is_deleted_after_confirmation_but_not_once_accepted()
+        Dim s = SignIn()
+        Dim kept = NewDraft("WF", "2024-03-01 10:00", "1, 'R-1', NULL")
+        Dim gone = NewDraft("WF", "2024-04-01 10:00", "1, 'R-2', NULL")
+        s.Get("SRFPro.aspx")
+        s.Click("BtDelete", "Priz_Delete", "0")
+        Assert.Equal("WF", Status(gone))
+        s.Click("BtDelete", "Priz_Delete", "1")
+        Assert.Contains("Проект справки был успешно удалён из базы данных.", s.Html)
+        Assert.Equal("", Status(gone))
+        Assert.Equal("0", Lines(gone))
+        Assert.Contains("Список проектов справок (1)", s.Html)
+        Db.Sql("UPDATE W3_SPR_RUB_PROJECT SET STATUS = 'A' WHERE SPR_ID_PROJECT = " & kept)
+        s.Click("BtDelete", "Priz_Delete", "1")
+        Assert.Contains("Ошибка! Невозможно удалить проект.", s.Html)
+        Assert.Equal("A", Status(kept))
+    End Sub
+
+    <Theory>
+    <InlineData("WF", "F", "ПЕРВИЧНЫЙ")>
+    <InlineData("WS", "S", "ПОВТОРНЫЙ")>
+    Public Sub Draft_sent_to_the_bank_becomes_visible_to_the_operator(ByVal before As String, ByVal after As String, ByVal label As String)
+        Dim s = SignIn()
+        Dim draft = NewDraft(before, "2024-03-01 10:00", "1, 'R-1', NULL")
+        s.Get("SRFPro.aspx")
+        s.Click("BtEndVvod")
+        Assert.Equal(after, Status(draft))
+        Assert.Contains(label, s.Html)
+        Assert.Contains("Проект доступен операционисту банка", s.Html)
+        Assert.DoesNotContain("value=""Передать в банк""", s.Html)
+    End Sub
+End Class
