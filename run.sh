@@ -7,7 +7,7 @@ RUN=$ROOT/.run
 mkdir -p "$RUN"
 set -a; . ./settings.conf; set +a
 export MONO_IOMAP=all
-PROJECTS="001_ClientBank/src/ClientBank.vbproj 003_W3VK/src/W3VK.vbproj tests/Tests.vbproj"
+PROJECTS="001_ClientBank/src/ClientBank.vbproj 002_W3ADMIN/src/W3ADMIN.vbproj 003_W3VK/src/W3VK.vbproj tests/Tests.vbproj"
 
 build() {
   for p in $PROJECTS; do dotnet build "$p" -nologo -v q -clp:ErrorsOnly; done
@@ -18,6 +18,8 @@ run_tests() {
   # start what the tests need (each start is idempotent)
   db || echo "db: see the messages above" >&2
   web
+  # the desktop programs' tests run on a virtual display of their own
+  unset DISPLAY; VK_DISPLAY=:99; display >/dev/null
   local runner; runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
   local rc=0
   rm -f "$RUN/results.xml"
@@ -118,10 +120,11 @@ admin() {
   db && windir && display
   LANG=ru_RU.UTF-8 LC_CTYPE=C.UTF-8 mono 002_W3ADMIN/src/bin/W3ADMIN.exe
 }
+# W3VK: sign in as a desktop user of role USER; the start ends at the program key check (README).
 vk() {
   dotnet build 003_W3VK/src/W3VK.vbproj -nologo -v q -clp:ErrorsOnly
   db && windir && display
-  mono 003_W3VK/src/bin/W3VK.exe
+  LANG=ru_RU.UTF-8 LC_CTYPE=C.UTF-8 mono 003_W3VK/src/bin/W3VK.exe
 }
 
 case "${1:-}" in

@@ -14,6 +14,7 @@ Public Class AdminTests
     Private ReadOnly admin As String = "adm" & bank
     Private ReadOnly windir As String = Path.Combine(Path.GetTempPath(), "w3admin" & bank)
     Private ReadOnly d As Dialogs
+    Private ReadOnly oldWindir As String = Environment.GetEnvironmentVariable("WINDIR")
 
     ''' <summary>A bank with two clients and its ADMIN; BCCAS.INI in a Windows directory of the test's own.</summary>
     Public Sub New()
@@ -32,6 +33,8 @@ Public Class AdminTests
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             f.Dispose()
         Next
+        Environment.SetEnvironmentVariable("WINDIR", oldWindir)
+        Directory.Delete(windir, True)
         d.Dispose()
     End Sub
 
@@ -152,11 +155,12 @@ Public Class AdminTests
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         Dim titles As New List(Of String)
+        Dim handled As New HashSet(Of String)(Toplevels())
         Using p = Process.Start(psi)
-            Dim typed = False, handled As New HashSet(Of String)
+            Dim typed = False
             Dim until = DateTime.Now.AddSeconds(40)
             While Not p.HasExited AndAlso DateTime.Now < until
-                For Each w In Xdotool("search --all --onlyvisible --maxdepth 1 --pid " & p.Id & " --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                For Each w In Toplevels()
                     If handled.Contains(w) Then Continue For
                     Dim title = Xdotool("getwindowname " & w)
                     If title = "" Then Continue For
@@ -180,6 +184,11 @@ Public Class AdminTests
         Return titles
     End Function
 
+    ''' <summary>The visible top-level windows of the display (the program's are those that were not there before it).</summary>
+    Private Shared Function Toplevels() As String()
+        Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
     Private Shared Function Xdotool(ByVal args As String) As String
         Dim psi As New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         psi.StandardOutputEncoding = System.Text.Encoding.UTF8
@@ -201,7 +210,9 @@ Public Class AdminTests
     <Fact>
     Public Sub A_wrong_password_is_refused()
         Dim titles = RunProgram(admin, "wrong")
-        Assert.Equal({"Регистрация Пользователя", "Регистрация Пользователя", "Сообщение об ошибке"}, titles)
+        ' the sign-in form, then its own message (the closing one may be gone with the key that closed this one)
+        Assert.Equal({"Регистрация Пользователя", "Регистрация Пользователя"}, titles.Take(2))
+        Assert.DoesNotContain(titles, Function(t) t.StartsWith("Администратор"))
     End Sub
 
     ' ---- the web users ----
@@ -312,6 +323,19 @@ Public Class AdminTests
         OnCard(main, "BtnDEL", Sub(f) Dialogs.Ctl(Of Button)(f, "BtnDEL").PerformClick())
         Assert.NotNull(d.Message("Вы действительно хотите удалить пользователя?"))
         Assert.Equal(w, Stored(w, "W3_USER_ID"))
+    End Sub
+
+    <Fact>
+    Public Sub A_user_gone_from_the_database_gives_the_RC_10_messages()
+        Dim w = WebUser(1)
+        Dim main = SignIn(admin, "pw" & bank)
+        SelectUser(w)
+        Db.Sql("DELETE FROM W3_USERS WHERE W3_USER_ID = '" & w & "';")
+        OnCard(main, "BtnDEL", Sub(f) Dialogs.Ctl(Of Button)(f, "BtnDEL").PerformClick())
+        OnCard(main, "BtnEDIT", Sub(f) FillAndSave(f, Nothing, w, "p" & w, "10.01.2024", "20.06.2032"))
+        Assert.NotNull(d.Message("Удаление невозможно. Пользователя нет в базе данных."))
+        Assert.NotNull(d.Message("Ошибка при сохранении изменений"))
+        Assert.Equal(0, Rows())
     End Sub
 
     <Fact>

@@ -15,8 +15,9 @@ Public Class VkScreensTests
     Private ReadOnly d As Dialogs
     Private ReadOnly main As FrmMain
 
-    ''' <summary>A bank with two clients; the globals the start sets before the program key check (which refuses every
-    ''' key), from a BCCAS.INI in a Windows directory of the test's own; then the main window.</summary>
+    ''' <summary>A bank (no program key) with two clients and its operator; BCCAS.INI in a Windows directory of the test's
+    ''' own; what the start leaves behind the program key check (which refuses every key): the operator signed in, the
+    ''' bank chosen, the working connection; then the main window as AppMain opens it.</summary>
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("ru-RU")
         Directory.CreateDirectory(windir)
@@ -24,11 +25,15 @@ Public Class VkScreensTests
             vbCrLf, Env("SQL_PORT"), Env("DB_NAME"), Env("DB_USER"), Env("DB_PASSWORD")))
         Environment.SetEnvironmentVariable("WINDIR", windir)
         Db.Sql(String.Format("INSERT INTO BANKS (BANK_ID, NAMEB, REGNB) VALUES ({0}, 'Банк {0}', 'R{0}');" &
-            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER) VALUES ({0}, 1, 'ООО Альфа {0}'), ({0}, 2, 'ЗАО Бета {0}');", bank))
+            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER) VALUES ({0}, 1, 'ООО Альфа {0}'), ({0}, 2, 'ЗАО Бета {0}');" &
+            "INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('vk{0}', 'pw', 'USER', {0});", bank))
         d = New Dialogs()
-        Common.ReadBCCASINI()
-        Common.MakeConnectionString()
-        gBANK_ID = bank : gUserName = "vk" & bank : gUserRole = "USER" : gUserNSet = ""
+        Assert.Equal(0, W3_VK.Common.ReadBCCASINI())
+        gAppUserName = "vk" & bank : gAppUserPassword = "pw"
+        Assert.Equal(0, W3_VK.Common.CheckSecurity())
+        W3_VK.Common.MakeConnectionString()
+        gBANK_ID = g_Array_BANK_ID(0)
+        Assert.Equal(0, SelectInfBank(gBANK_ID))
         main = New FrmMain()
         main.Show()
     End Sub

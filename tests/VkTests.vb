@@ -1,5 +1,7 @@
 ' W3VK (003): the start up to the program key check, and the operator's review of the clients' drafts behind it,
 ' through the program's forms and modules.
+Imports System.Collections.Generic
+Imports System.Diagnostics
 Imports System.Globalization
 Imports System.IO
 Imports System.Linq
@@ -37,10 +39,14 @@ Public Class VkTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Dispose()
-        Next
-        d.Dispose()
+        Try
+            d.Dispose()
+        Finally
+            For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                f.Dispose()
+            Next
+            Application.DoEvents()
+        End Try
     End Sub
 
     Private Shared Function Env(ByVal name As String) As String
@@ -54,7 +60,7 @@ Public Class VkTests
             Case "VAL_OPR"
                 sql = "INSERT INTO W3_SPR_VAL_OPR_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) VALUES ({0}, 1, '{1}', NOW());" &
                     "INSERT INTO W3_SPR_VAL_OPR_PROJECT_STR (SPR_ID_PROJECT, NPP, N_UVED, SCHET_ID, D_SPR, DIRECTION, KODOP, VALP, SUMP, PS_ID, VALK, SUMK, PRIM_CLIENT) " &
-                    "VALUES (LAST_INSERT_ID(), 1, 'П-{2}', {3}, '2026-03-02', '1', '10100', '840', 1500.50, {4}, '840', 1500.50, 'от клиента');"
+                    "VALUES (LAST_INSERT_ID(), 1, 'П-{3}', {3}, '2026-03-02', '1', '10100', '840', 1500.50, {4}, '840', 1500.50, 'от клиента');"
             Case "RUB"
                 sql = "INSERT INTO W3_SPR_RUB_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) VALUES ({0}, 1, '{1}', NOW());" &
                     "INSERT INTO W3_SPR_RUB_PROJECT_STR (SPR_ID_PROJECT, NPP, SCHET_ID, D_ZACH, KODOP, SUM_RUB, PS_ID, VALK, SUM_VALK) " &
@@ -69,6 +75,16 @@ Public Class VkTests
 
     Private Function Stored(ByVal kind As String, ByVal id As Integer, ByVal columns As String) As String
         Return Db.Sql("SELECT " & columns & " FROM W3_SPR_" & kind & "_PROJECT WHERE SPR_ID_PROJECT = " & id)
+    End Function
+
+    ''' <summary>A web user of the first client, signed in to the site.</summary>
+    Private Function WebSite() As Site
+        Db.Sql("INSERT INTO W3_USERS (BANK_ID, RESIDENT_ID, W3_USER_ID, W3_USER_PW, D_BEG, D_END) VALUES (" & bank & ", 1, 'w" & bank &
+               "', 'pw', CURDATE() - INTERVAL 1 DAY, CURDATE() + INTERVAL 1 YEAR);")
+        Dim s As New Site()
+        s.Get("main.aspx")
+        s.Click("BtLogin", "TxLoginName", "w" & bank, "TxLoginPsw", "pw")
+        Return s
     End Function
 
     ''' <summary>The start up to the key check: BCCAS.INI, sign-in through LOGIN; answers CheckSecurity's result.</summary>
@@ -100,6 +116,50 @@ Public Class VkTests
 
     ' ---- the start ----
 
+    ''' <summary>Starts the program itself (its refusals end the process), types into the sign-in form with xdotool and
+    ''' presses Enter in each window; answers the titles of the windows it showed.</summary>
+    Private Function RunProgram(ByVal name As String, ByVal password As String) As List(Of String)
+        Dim psi As New ProcessStartInfo("mono", """" & GetType(FrmMain).Assembly.Location & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("WINDIR") = windir
+        psi.EnvironmentVariables("LANG") = "ru_RU.UTF-8"
+        Dim titles As New List(Of String)
+        ' Mono names no process on its windows: the windows already there are not the program's
+        Dim handled As New HashSet(Of String)(Xdotool("search --maxdepth 1 --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries))
+        Using p = Process.Start(psi)
+            Dim until = DateTime.Now.AddSeconds(40)
+            While Not p.HasExited AndAlso DateTime.Now < until
+                For Each w In Xdotool("search --maxdepth 1 --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim title = Xdotool("getwindowname " & w)
+                    If title = "" OrElse Not handled.Add(w) Then Continue For
+                    titles.Add(title)
+                    Xdotool("windowfocus --sync " & w)
+                    Thread.Sleep(300)
+                    If titles.Count = 1 Then Xdotool("type " & name) : Xdotool("key Return") : Xdotool("type " & password)
+                    Xdotool("key Return")
+                Next
+                Thread.Sleep(200)
+            End While
+            If Not p.HasExited Then p.Kill()
+            Assert.True(p.WaitForExit(5000), "the program did not end")
+        End Using
+        Return titles
+    End Function
+
+    Private Shared Function Xdotool(ByVal args As String) As String
+        Dim psi As New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        psi.StandardOutputEncoding = System.Text.Encoding.UTF8
+        Using p = Process.Start(psi)
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output.Trim()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub The_program_ends_with_its_message_after_the_sign_in()
+        Assert.Equal({"Регистрация Пользователя", "Сообщение об ошибке"}, RunProgram(user, "pw"))
+    End Sub
+
     <Fact>
     Public Sub Start_ends_at_the_key_check_or_before_it()
         ' a wrong password is refused by LOGIN
@@ -123,6 +183,26 @@ Public Class VkTests
         Assert.Equal(0, SelectInfBank(bank))
         Assert.Equal("K-" & bank, gKEY_PRG)
         Assert.False(W3_VK.Common.DeCod(gKEY_PRG, gChkBankRegNumber, gChkCount, gChkType, gChkDate))
+    End Sub
+
+    <Fact>
+    Public Sub A_user_of_several_banks_chooses_the_bank_whose_key_is_then_checked()
+        Db.Sql("UPDATE USERS SET BANK_ID = NULL WHERE USER_NAME = '" & user & "';" &
+               "UPDATE BANKS SET KEY_PRG = 'K-" & bank & "' WHERE BANK_ID = " & bank)
+        Assert.Equal(0, SignIn(user, "pw"))
+        Assert.True(UBound(g_Array_BANK_ID) > 1)
+        W3_VK.Common.MakeConnectionString()
+        d.OnShown(Of frmselbank)(Sub(f)
+                                     For i = 0 To CInt(f.lngBANKSCount) - 1
+                                         If CInt(f.grdBANKS(i, 0)) = bank Then f.grdBANKS.CurrentRowIndex = i
+                                     Next
+                                     f.btnSelect.PerformClick()
+                                 End Sub)
+        Dim sel As New frmselbank()
+        sel.ShowDialog()
+        Assert.Equal(bank, gBANK_ID)
+        Assert.Equal("R" & bank, gBankRegNumber)
+        Assert.Equal("K-" & bank, gKEY_PRG)
     End Sub
 
     ' ---- the draft lists ----
@@ -196,10 +276,14 @@ Public Class VkTests
         Assert.Equal(3, d.Messages.Where(Function(m) m = "Проект справки принят.").Count())
         For Each kind In ids.Keys
             Assert.Equal("A" & vbTab & "Иванов И.И." & vbTab & "Начальник отдела", Stored(kind, ids(kind), "STATUS, UPOLNOMB_FIO, UPOLNOMB_DOL"))
-            ' registered as the site lists it (SVO, SPD, SRF pages)
+            ' registered: the certificate made from the draft (the site's SVO, SPD and SRF pages list these)
             Assert.Equal(ids(kind).ToString(), Db.Sql("SELECT SPR_ID_PROJECT FROM SPR_" & kind & " WHERE SPR_ID = " & Stored(kind, ids(kind), "SPR_ID")))
         Next
-        Assert.Contains(Stored("VAL_OPR", ids("VAL_OPR"), "SPR_ID"), Db.Sql("CALL W3_LIST_SPR_VAL_OPR(" & bank & ", 1, NULL, NULL, 'DESC')"))
+        Dim site = WebSite()
+        For Each page In {"SVO", "SRF"}
+            site.Get(page & ".aspx")
+            Assert.Contains("№ " & Stored(If(page = "SVO", "VAL_OPR", "RUB"), ids(If(page = "SVO", "VAL_OPR", "RUB")), "SPR_ID") & " от " & Today.ToString("dd.MM.yyyy"), site.Html)
+        Next
         Assert.Equal("Принят", FrmSPR_RUB.LStatus.Text)
         Assert.False(main.ToolBarAdd.Enabled)
         REFRESH.AgrSpr_Rub()
@@ -216,6 +300,10 @@ Public Class VkTests
         Assert.Equal("Проект справки отклонен.", d.Messages.Last())
         Assert.Equal("N" & vbTab & "Петров П.П." & vbTab & "Экономист" & vbTab & "NULL", Stored("VAL_OPR", v, "STATUS, UPOLNOMB_FIO, UPOLNOMB_DOL, SPR_ID"))
         Assert.Equal("Отклонен", FrmSPR_VAL_OPR.LStatus.Text)
+        Dim site = WebSite()
+        site.Get("SVOPro.aspx")
+        Assert.Contains("ОТКЛОНЁН", site.Html)
+        Assert.Contains("Петров П.П.", site.Html)
     End Sub
 
     <Fact>
@@ -288,8 +376,12 @@ Public Class VkTests
         Dim ini = File.ReadAllText(Path.Combine(windir, "BCCAS.INI"))
         Assert.Contains("UPOLNOMB_FIO=Сидоров С.С.", ini)
         Assert.Contains("UPOLNOMB_DOL=Заместитель", ini)
+        ' the next start reads it back (and then chooses the bank again)
         gUPOLNOMB_FIO = "" : gUPOLNOMB_DOL = ""
+        gBCCASINIFileName = windir & "\SOLTENOR.INI"   ' as the sign-in form leaves it
         Assert.Equal(0, W3_VK.Common.ReadBCCASINI())
+        Assert.Equal("Сидоров С.С.", gUPOLNOMB_FIO)
+        gBANK_ID = bank
         main.MnuInfoPayment.PerformClick()
         Click(main, main.ToolBarAdd)
         Assert.Equal("Сидоров С.С." & vbTab & "Заместитель", Stored("VAL_OPR", v, "UPOLNOMB_FIO, UPOLNOMB_DOL"))
@@ -344,6 +436,21 @@ Public Class VkTests
                      d.Messages.Where(Function(m) Not m.StartsWith("Вы действительно")))
     End Sub
 
+    <Fact>
+    Public Sub A_remark_on_a_line_gone_meanwhile_gives_the_RC_10_message()
+        Dim v = Draft("VAL_OPR", "F")
+        Dim main = Desk()
+        d.OnShown(Of FrmSPR_VAL_OPRD)(Sub(f)
+                                          Db.Sql("DELETE FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & v)
+                                          f.tbPrim.Text = "Уточните код"
+                                          f.cmdAdd.PerformClick()
+                                          f.Close()
+                                      End Sub)
+        main.MnuInfoPayment.PerformClick()
+        Click(main, main.ToolBarEdit)
+        Assert.Equal("Ошибка при редактировании валютной операции." & vbCrLf, d.Messages.Last())
+    End Sub
+
     ' ---- windows and about box ----
 
     <Fact>
@@ -365,6 +472,6 @@ Public Class VkTests
                                            f.BtnOK.PerformClick()
                                        End Sub)
         main.mnuAbout.PerformClick()
-        Assert.StartsWith("О программе: Операционист Клиент-Банк", about)
+        Assert.Equal("О программе: Операционист Клиент-Банк", about)
     End Sub
 End Class

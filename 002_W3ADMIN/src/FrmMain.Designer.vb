@@ -43,7 +43,7 @@ Partial Class FrmMain
         Me.GridUsers.Name = "GridUsers"
         Me.GridUsers.ReadOnly = True
         Me.GridUsers.Size = New System.Drawing.Size(800, 360)
-        Me.GridUsers.TabIndex = 0
+        Me.GridUsers.TabIndex = 5
         '
         'BtnINS
         '
@@ -51,7 +51,7 @@ Partial Class FrmMain
         Me.BtnINS.Location = New System.Drawing.Point(8, 376)
         Me.BtnINS.Name = "BtnINS"
         Me.BtnINS.Size = New System.Drawing.Size(144, 24)
-        Me.BtnINS.TabIndex = 1
+        Me.BtnINS.TabIndex = 0
         Me.BtnINS.Text = "Ввод"
         '
         'BtnEDIT
@@ -60,7 +60,7 @@ Partial Class FrmMain
         Me.BtnEDIT.Location = New System.Drawing.Point(160, 376)
         Me.BtnEDIT.Name = "BtnEDIT"
         Me.BtnEDIT.Size = New System.Drawing.Size(144, 24)
-        Me.BtnEDIT.TabIndex = 2
+        Me.BtnEDIT.TabIndex = 1
         Me.BtnEDIT.Text = "Коррекция"
         '
         'BtnDEL
@@ -69,7 +69,7 @@ Partial Class FrmMain
         Me.BtnDEL.Location = New System.Drawing.Point(312, 376)
         Me.BtnDEL.Name = "BtnDEL"
         Me.BtnDEL.Size = New System.Drawing.Size(144, 24)
-        Me.BtnDEL.TabIndex = 3
+        Me.BtnDEL.TabIndex = 2
         Me.BtnDEL.Text = "Удаление"
         '
         'BtnVIEW
@@ -78,7 +78,7 @@ Partial Class FrmMain
         Me.BtnVIEW.Location = New System.Drawing.Point(464, 376)
         Me.BtnVIEW.Name = "BtnVIEW"
         Me.BtnVIEW.Size = New System.Drawing.Size(144, 24)
-        Me.BtnVIEW.TabIndex = 4
+        Me.BtnVIEW.TabIndex = 3
         Me.BtnVIEW.Text = "Просмотр"
         '
         'BtnExit
@@ -87,7 +87,7 @@ Partial Class FrmMain
         Me.BtnExit.Location = New System.Drawing.Point(664, 376)
         Me.BtnExit.Name = "BtnExit"
         Me.BtnExit.Size = New System.Drawing.Size(144, 24)
-        Me.BtnExit.TabIndex = 5
+        Me.BtnExit.TabIndex = 4
         Me.BtnExit.Text = "Выход"
         '
         'FrmMain

@@ -22,6 +22,11 @@ Public Class FrmMain
         End
     End Sub
 
+    ' Mono's DataGrid fails when an empty read-only grid gets the focus: an empty list takes no clicks
+    Private Sub GridUsers_DataSourceChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridUsers.DataSourceChanged
+        GridUsers.Enabled = TypeOf GridUsers.DataSource Is DataSet AndAlso DirectCast(GridUsers.DataSource, DataSet).Tables(0).Rows.Count > 0
+    End Sub
+
     ' открыть карточку пользователя в режиме Mode; кроме ввода нужна текущая строка грида
     Private Sub OpenUser(ByVal Mode As String)
         If Mode <> "INS" And (FGRID.DataSource Is Nothing OrElse FGRID.BindingContext(FGRID.DataSource, FGRID.DataMember).Count = 0) Then Exit Sub

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' About box (Справка → О программе): the program's name and version; OK closes it.
+''' About box (Справка → О программе): the program's name; OK closes it.
 ''' </summary>
 Public Class FrmAboutProgramm
     Inherits System.Windows.Forms.Form
@@ -16,7 +16,7 @@ Public Class FrmAboutProgramm
         Me.BtnOK = New System.Windows.Forms.Button
         Me.LblName.Location = New System.Drawing.Point(8, 8)
         Me.LblName.Size = New System.Drawing.Size(280, 48)
-        Me.LblName.Text = "Операционист Клиент-Банк" & vbCrLf & "Версия " & My.Application.Info.Version.ToString()
+        Me.LblName.Text = "Операционист Клиент-Банк"
         Me.BtnOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.BtnOK.Location = New System.Drawing.Point(108, 64)
         Me.BtnOK.Text = "OK"
@@ -28,7 +28,7 @@ Public Class FrmAboutProgramm
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "О программе"
     End Sub
 End Class

@@ -376,7 +376,7 @@ Public Class FrmSPR_CONFIRM
         End If
     End Sub
 
-    Public Overrides Sub Refresh()
+    Public Shadows Sub Refresh()
         ' Rebuilds the draft list, which selects the first draft and reloads its grid.
         Load_Combobox()
     End Sub

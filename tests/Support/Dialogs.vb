@@ -20,10 +20,13 @@ Public Class Dialogs
     Private ReadOnly actions As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly deadline As DateTime = DateTime.Now.AddSeconds(30)
     Private failure As Exception
+    ' Only the newest one answers: one left undisposed by a failed test stays quiet.
+    Private Shared newest As Dialogs
 
     Public Sub New()
         AddHandler timer.Tick, AddressOf Tick
         timer.Start()
+        newest = Me
     End Sub
 
     Public Sub OnShown(Of T As Form)(ByVal action As Action(Of T))
@@ -41,6 +44,7 @@ Public Class Dialogs
     End Function
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+        If newest IsNot Me Then Return
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible Then Continue For
             If DateTime.Now > deadline AndAlso f.Modal Then
@@ -69,6 +73,11 @@ Public Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
+        ' The forms it saw are disposed now, message boxes first: left to the finalizer, a form whose owner is
+        ' disposed already fails in Mono (a GDI+ error on the finalizer thread ends the test run).
+        For Each f In seen.OrderBy(Function(x) If(x.GetType().Name = "MessageBoxForm", 0, 1)).ToList()
+            f.Dispose()
+        Next
         If failure IsNot Nothing Then Throw New Exception("in a dialog: " & failure.Message, failure)
     End Sub
 End Class
