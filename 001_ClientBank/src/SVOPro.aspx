@@ -1,4 +1,5 @@
 <%@ Page Language="vb" AutoEventWireup="false" CodeBehind="SVOPro.aspx.vb" Inherits="ClientBank.SVOPro" %>
+<%@ Register TagPrefix="cb" TagName="Nav" Src="Nav.ascx" %>
 <!DOCTYPE HTML PUBLIC "-//W3C//DTD HTML 4.0 Transitional//EN">
 <html>
 <head>
