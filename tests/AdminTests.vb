@@ -19,13 +19,9 @@ Public Class AdminTests
     ''' <summary>A bank with two clients and its ADMIN; BCCAS.INI in a Windows directory of the test's own.</summary>
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("ru-RU")
-        Directory.CreateDirectory(windir)
-        File.WriteAllText(Path.Combine(windir, "BCCAS.INI"), String.Format("[CONNECTION]{0}SQLServerName=127.0.0.1,{1}{0}DataBaseName={2}{0}UserTmp_ID={3}{0}UserTmp_PW={4}{0}",
-            vbCrLf, Env("SQL_PORT"), Env("DB_NAME"), Env("DB_USER"), Env("DB_PASSWORD")))
-        Environment.SetEnvironmentVariable("WINDIR", windir)
-        Db.Sql(String.Format("INSERT INTO BANKS (BANK_ID, NAMEB, REGNB) VALUES ({0}, 'Банк {0}', 'R{0}');" &
-            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER) VALUES ({0}, 1, 'ООО Альфа {0}'), ({0}, 2, 'ЗАО Бета {0}');" &
-            "INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('{1}', 'pw{0}', 'ADMIN', {0});", bank, admin))
+        Desktop.UseWindir(windir)
+        Desktop.NewBank(bank)
+        Db.Sql(String.Format("INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('{1}', 'pw{0}', 'ADMIN', {0});", bank, admin))
         d = New Dialogs()
     End Sub
 
@@ -37,10 +33,6 @@ Public Class AdminTests
         Directory.Delete(windir, True)
         d.Dispose()
     End Sub
-
-    Private Shared Function Env(ByVal name As String) As String
-        Return Environment.GetEnvironmentVariable(name)
-    End Function
 
     Private Function WebUser(ByVal resident As Integer, Optional ByVal blk As String = "NULL") As String
         Dim name = "w" & Db.NewId()
@@ -144,8 +136,7 @@ Public Class AdminTests
         Assert.Equal(bank.ToString(), Ini("LastBANK_ID"))
     End Sub
 
-    ''' <summary>Starts the program itself (its refusals end the process), types into the sign-in form with xdotool and
-    ''' presses Enter in each message box; answers the titles of the windows it showed.</summary>
+    ''' <summary>Starts the program itself under the test's Windows directory; answers the titles of the windows it showed.</summary>
     Private Function RunProgram(ByVal name As String, ByVal password As String) As List(Of String)
         Dim psi As New ProcessStartInfo("mono", """" & GetType(FrmMain).Assembly.Location & """")
         psi.UseShellExecute = False
@@ -154,49 +145,7 @@ Public Class AdminTests
         psi.EnvironmentVariables("LC_CTYPE") = "C.UTF-8"
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
-        Dim titles As New List(Of String)
-        Dim handled As New HashSet(Of String)(Toplevels())
-        Using p = Process.Start(psi)
-            Dim typed = False
-            Dim until = DateTime.Now.AddSeconds(40)
-            While Not p.HasExited AndAlso DateTime.Now < until
-                For Each w In Toplevels()
-                    If handled.Contains(w) Then Continue For
-                    Dim title = Xdotool("getwindowname " & w)
-                    If title = "" Then Continue For
-                    handled.Add(w)
-                    titles.Add(title)
-                    Xdotool("windowfocus --sync " & w)
-                    Thread.Sleep(300)
-                    If Not typed Then
-                        typed = True
-                        Xdotool("type " & name)
-                        Xdotool("key Return")
-                        Xdotool("type " & password)
-                    End If
-                    Xdotool("key Return")
-                Next
-                Thread.Sleep(200)
-            End While
-            If Not p.HasExited Then p.Kill()
-            Assert.True(p.WaitForExit(5000), "the program did not end")
-        End Using
-        Return titles
-    End Function
-
-    ''' <summary>The visible top-level windows of the display (the program's are those that were not there before it).</summary>
-    Private Shared Function Toplevels() As String()
-        Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-    End Function
-
-    Private Shared Function Xdotool(ByVal args As String) As String
-        Dim psi As New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        psi.StandardOutputEncoding = System.Text.Encoding.UTF8
-        Using p = Process.Start(psi)
-            Dim output = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return output.Trim()
-        End Using
+        Return Desktop.RunProgram(psi, name, password)
     End Function
 
     <Fact>
@@ -227,8 +176,7 @@ Public Class AdminTests
                      Stored(name, "BANK_ID, RESIDENT_ID, W3_USER_PW, D_BEG, D_END, BLK_FLAG"))
         Assert.True(SelectUser(name) >= 0)
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", name, "TxLoginPsw", "pw1")
+        s.SignIn(name, "pw1")
         Assert.EndsWith("Welcome.aspx", s.Url)
         Assert.Contains("ЗАО Бета " & bank, s.Html)
     End Sub

@@ -4,23 +4,15 @@ Imports System.Text.RegularExpressions
 Public Class CertificateTests
     Private Function SignIn(ByVal u As WebUser) As Site
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        s.SignIn(u.Name, u.Password)
         Return s
     End Function
 
     ''' <summary>Inserts a registered certificate (header given as table, extra columns and values) with its lines; answers its SPR_ID.</summary>
     Private Function NewCertificate(ByVal table As String, ByVal cols As String, ByVal vals As String,
                                     ByVal lineCols As String, ByVal ParamArray lines() As String) As String
-        Dim sql As String = String.Format("INSERT INTO {0} (BANK_ID, RESIDENT_ID, D_PRED{1}) VALUES ({2}); SET @s = LAST_INSERT_ID();", table, cols, vals)
-        For Each line In lines
-            sql &= String.Format("INSERT INTO {0}_STR (SPR_ID, {1}) VALUES (@s, {2});", table, lineCols, line)
-        Next
-        Return Db.Sql(sql & "SELECT @s;")
-    End Function
-
-    Private Function PostBackTarget(ByVal html As String, ByVal pattern As String) As String
-        Return Regex.Match(html, "__doPostBack\((?:'|&#39;)(" & pattern & ")(?:'|&#39;)").Groups(1).Value
+        Return Db.NewRows(String.Format("INSERT INTO {0} (BANK_ID, RESIDENT_ID, D_PRED{1}) VALUES ({2})", table, cols, vals),
+            "INSERT INTO " & table & "_STR (SPR_ID, " & lineCols & ") VALUES (@id, {0})", lines)
     End Function
 
     <Fact>
@@ -45,7 +37,7 @@ Public Class CertificateTests
         Assert.Contains("Необходимо выбрать Паспорт сделки!", s.Html)
         ' the current passport is chosen on PS.aspx; SPD.aspx then switches between passports
         s.Get("PS.aspx")
-        s.PostBack(PostBackTarget(s.Html, "grdPS\$[^'&]+"), "")
+        s.PostBack(s.PostBackTarget("grdPS\$[^'&]+"), "")
         s.Get("SPD.aspx")
         Assert.Contains(psA & "/0001/0001/1/1 (справок: 1)", s.Html)
         Assert.Contains(psB & "/0001/0001/1/1 (справок: 2)", s.Html)
@@ -58,7 +50,7 @@ Public Class CertificateTests
         Assert.Contains("Найдено всего подтверждающих документов по текущей справке: 12", s.Html)
         Assert.Contains("GTD-10", s.Html)
         Assert.DoesNotContain("GTD-11", s.Html)
-        s.PostBack(PostBackTarget(s.Html, "grdPS\$[^'&]+"), "")
+        s.PostBack(s.PostBackTarget("grdPS\$[^'&]+"), "")
         Assert.Contains("GTD-12", s.Html)
         Assert.Contains("1200,50", s.Html)
         s.Get("SPDDetail.aspx")

@@ -9,8 +9,7 @@ Public Class PassportTests
     ''' <summary>A client with its web user, signed in; its passports and payments are added by each test.</summary>
     Public Sub New()
         u = Db.NewWebUser()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        s.SignIn(u.Name, u.Password)
     End Sub
 
     ''' <summary>Adds a passport of the client (number NNNNNNNN/1481/0000/type/0); answers its PS_ID.</summary>

@@ -10,16 +10,11 @@ Public Class SignInTests
         Return name
     End Function
 
-    Private Function SignIn(ByVal s As Site, ByVal name As String, ByVal password As String) As String
-        s.Get("main.aspx")
-        Return s.Click("BtLogin", "TxLoginName", name, "TxLoginPsw", password)
-    End Function
-
     <Fact>
     Public Sub Sign_in_shows_the_client_and_the_last_sign_in_on_Welcome()
         Dim name = NewUser(", D_LAST_LOGIN", ", '2024-03-05 09:07:05'")
         Dim s As New Site()
-        SignIn(s, name, "pw" & name)
+        s.SignIn(name, "pw" & name)
         Assert.EndsWith("Welcome.aspx", s.Url)
         Dim id = name.Substring(1)
         Assert.Contains("ООО Клиент " & id, s.Html)
@@ -36,7 +31,7 @@ Public Class SignInTests
     <InlineData("x", "wrong", "Ошибка! Неверное имя пользователя или пароль!")>
     Public Sub Refused_sign_in_says_why(ByVal name As String, ByVal password As String, ByVal message As String)
         Dim s As New Site()
-        SignIn(s, If(name = "x", NewUser(), name), password)
+        s.SignIn(If(name = "x", NewUser(), name), password)
         Assert.EndsWith("main.aspx", s.Url)
         Assert.Contains(message, s.Html)
     End Sub
@@ -48,7 +43,7 @@ Public Class SignInTests
     Public Sub Blocked_or_out_of_date_user_is_refused(ByVal cols As String, ByVal vals As String)
         Dim name = NewUser(cols, vals)
         Dim s As New Site()
-        SignIn(s, name, "pw" & name)
+        s.SignIn(name, "pw" & name)
         Assert.Contains("Ошибка! Неверное имя пользователя или пароль!", s.Html)
     End Sub
 
@@ -56,7 +51,7 @@ Public Class SignInTests
     Public Sub Signed_in_visitor_of_main_goes_back_to_the_recorded_page()
         Dim name = NewUser(", D_BEG, D_END", ", CURDATE(), CURDATE()")
         Dim s As New Site()
-        SignIn(s, name, "pw" & name)
+        s.SignIn(name, "pw" & name)
         s.Get("main.aspx")
         Assert.EndsWith("Welcome.aspx", s.Url)
     End Sub
@@ -65,7 +60,7 @@ Public Class SignInTests
     Public Sub Sign_out_returns_to_main_with_session_ended()
         Dim name = NewUser()
         Dim s As New Site()
-        SignIn(s, name, "pw" & name)
+        s.SignIn(name, "pw" & name)
         s.Get("EndSession.aspx")
         Assert.EndsWith("main.aspx?Aph=1", s.Url)
         Assert.Contains("Ваш сеанс завершён", s.Html)

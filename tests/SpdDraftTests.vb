@@ -1,37 +1,41 @@
 ' Drafts of certificates of supporting documents (SPDPro, SPDProEdit, SPDProDetail), through the started site.
-Imports System.Text.RegularExpressions
-
 Public Class SpdDraftTests
-    ''' <summary>A fresh web user with one deal passport (contract currency 840), signed in with it chosen as the current passport on PS.aspx.</summary>
-    Private Function SignInWithPassport(ByRef u As WebUser, ByRef ps As Integer) As Site
+    ''' <summary>A fresh web user with one deal passport (contract currency 840), the currencies and the document codes; answers the passport's id.</summary>
+    Private Function NewPassport(ByRef u As WebUser) As Integer
         u = Db.NewWebUser()
-        ps = Db.NewId()
+        Dim ps = Db.NewId()
         Db.Sql(String.Format("INSERT IGNORE INTO VALW VALUES ('840', 'Доллар США'), ('978', 'Евро');" &
             "INSERT IGNORE INTO CONFIRM_DOC VALUES ('01', 'ГТД (вывоз)'), ('04', 'Акт');" &
             "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({0}, {1}, {2}, '{0}/0001/0001/1/1', '1', '840');",
             ps, u.BankId, u.ResidentId))
+        Return ps
+    End Function
+
+    ''' <summary>The same, signed in with the passport chosen as the current one on PS.aspx.</summary>
+    Private Function SignInWithPassport(ByRef u As WebUser, ByRef ps As Integer) As Site
+        ps = NewPassport(u)
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        s.SignIn(u.Name, u.Password)
         s.Get("PS.aspx")
-        s.PostBack(Regex.Match(s.Html, "__doPostBack\((?:'|&#39;)(grdPS\$[^'&]+)").Groups(1).Value, "")
+        s.PostBack(s.PostBackTarget("grdPS\$[^'&]+"), "")
         Return s
     End Function
 
     ''' <summary>Inserts a draft of the passport (status, creation date, extra header columns) with lines (NPP, KODD, N_GTD, SUMP, PRIM_OPER); answers its id.</summary>
     Private Function NewDraft(ByVal u As WebUser, ByVal ps As Integer, ByVal status As String, ByVal created As String,
                               ByVal ParamArray lines() As String) As String
-        Dim sql As String = String.Format("INSERT INTO W3_SPR_CONFIRM_PROJECT (BANK_ID, RESIDENT_ID, PS_ID, STATUS, D_INSERT) " &
-            "VALUES ({0}, {1}, {2}, '{3}', '{4}'); SET @d = LAST_INSERT_ID();", u.BankId, u.ResidentId, ps, status, created)
-        For Each line In lines
-            sql &= "INSERT INTO W3_SPR_CONFIRM_PROJECT_STR (SPR_ID_PROJECT, NPP, KODD, N_GTD, SUMP, PRIM_OPER, D_DOC, VALP, VALK, SUMK) " &
-                   "VALUES (@d, " & line & ", '2024-02-01', '840', '840', 0);"
-        Next
-        Return Db.Sql(sql & "SELECT @d;")
+        Return Db.NewRows(String.Format("INSERT INTO W3_SPR_CONFIRM_PROJECT (BANK_ID, RESIDENT_ID, PS_ID, STATUS, D_INSERT) " &
+            "VALUES ({0}, {1}, {2}, '{3}', '{4}')", u.BankId, u.ResidentId, ps, status, created),
+            "INSERT INTO W3_SPR_CONFIRM_PROJECT_STR (SPR_ID_PROJECT, NPP, KODD, N_GTD, SUMP, PRIM_OPER, D_DOC, VALP, VALK, SUMK) " &
+            "VALUES (@id, {0}, '2024-02-01', '840', '840', 0)", lines)
     End Function
 
     Private Function Status(ByVal draft As String) As String
         Return Db.Sql("SELECT STATUS FROM W3_SPR_CONFIRM_PROJECT WHERE SPR_ID_PROJECT = " & draft)
+    End Function
+
+    Private Function Lines(ByVal draft As String) As String
+        Return Db.Sql("SELECT COUNT(*) FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft)
     End Function
 
     <Fact>
@@ -132,7 +136,7 @@ Public Class SpdDraftTests
         Db.Sql(String.Format("UPDATE W3_SPR_CONFIRM_PROJECT SET STATUS = '{0}' WHERE SPR_ID_PROJECT = {1}", statusMeanwhile, draft))
         s.Click("BtSave", "NPP", npp, "Data", "010224", "DDKodDoc", "04", "KodValD", valp, "SumD", "5", "SumK", If(valp = "840", "5", "6"))
         Assert.Contains(message, s.Html)
-        Assert.Equal("1", Db.Sql("SELECT COUNT(*) FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("1", Lines(draft))
     End Sub
 
     <Fact>
@@ -143,7 +147,7 @@ Public Class SpdDraftTests
         s.Get("SPDPro.aspx")
         s.Get("SPDProEdit.aspx?NPP=2")
         s.Click("BtDelete", "Priz_Delete", "0")
-        Assert.Equal("2", Db.Sql("SELECT COUNT(*) FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("2", Lines(draft))
         s.Click("BtDelete", "Priz_Delete", "1")
         Assert.EndsWith("SPDPro.aspx", s.Url)
         Assert.Contains("Найдено всего подтверждающих документов по текущему проекту справки: 1", s.Html)
@@ -194,9 +198,8 @@ Public Class SpdDraftTests
     <InlineData("'04', '840', '978', 5", 200)>
     <InlineData("'04', '840', '840', NULL", 210)>
     Public Sub Insert_checks_codes_against_dictionaries_and_passport(ByVal koddValpValkSumk As String, ByVal rc As Integer)
-        Dim u = Db.NewWebUser(), ps = Db.NewId()
-        Db.Sql(String.Format("INSERT IGNORE INTO VALW VALUES ('840', 'Доллар США'), ('978', 'Евро'); INSERT IGNORE INTO CONFIRM_DOC VALUES ('04', 'Акт');" &
-            "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({0}, {1}, {2}, '{0}/0001/0001/1/1', '1', '840');", ps, u.BankId, u.ResidentId))
+        Dim u As WebUser = Nothing
+        Dim ps = NewPassport(u)
         Dim v = koddValpValkSumk.Split({", "}, 2, StringSplitOptions.None)
         Assert.Equal(rc.ToString(), Db.Sql(String.Format("CALL W3_SPR_CONFIRM_PROJECT_INSERT({0}, {1}, {2}, NULL, 1, {3}, NOW(), '', 5, {4}, NULL, NULL, NULL, @rc, @id); SELECT @rc;",
             u.BankId, u.ResidentId, ps, v(0), v(1))))

@@ -14,20 +14,16 @@ Public Class SrfDraftTests
             "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({2}, {3}, {4}, '{2}/0001/0001/1/0', '1', '840');",
             schet, usd, ps, u.BankId, u.ResidentId))
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        s.SignIn(u.Name, u.Password)
         Return s
     End Function
 
     ''' <summary>Inserts a draft (status, creation date) with lines (NPP, PRIM_CLIENT, PRIM_OPER); answers its id.</summary>
     Private Function NewDraft(ByVal status As String, ByVal created As String, ByVal ParamArray lines() As String) As String
-        Dim sql As String = String.Format("INSERT INTO W3_SPR_RUB_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) " &
-            "VALUES ({0}, {1}, '{2}', '{3}'); SET @d = LAST_INSERT_ID();", u.BankId, u.ResidentId, status, created)
-        For Each line In lines
-            sql &= "INSERT INTO W3_SPR_RUB_PROJECT_STR (SPR_ID_PROJECT, NPP, PRIM_CLIENT, PRIM_OPER, SCHET_ID, D_ZACH, KODOP, SUM_RUB, PS_ID, VALK, SUM_VALK) " &
-                   "VALUES (@d, " & line & ", " & schet & ", '2024-02-01', '10100', 5000, " & ps & ", '840', 50);"
-        Next
-        Return Db.Sql(sql & "SELECT @d;")
+        Return Db.NewRows(String.Format("INSERT INTO W3_SPR_RUB_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) " &
+            "VALUES ({0}, {1}, '{2}', '{3}')", u.BankId, u.ResidentId, status, created),
+            "INSERT INTO W3_SPR_RUB_PROJECT_STR (SPR_ID_PROJECT, NPP, PRIM_CLIENT, PRIM_OPER, SCHET_ID, D_ZACH, KODOP, SUM_RUB, PS_ID, VALK, SUM_VALK) " &
+            "VALUES (@id, {0}, " & schet & ", '2024-02-01', '10100', 5000, " & ps & ", '840', 50)", lines)
     End Function
 
     Private Function Status(ByVal draft As String) As String
@@ -40,12 +36,8 @@ Public Class SrfDraftTests
 
     ''' <summary>Fields of a valid receipt line for SRFProEdit.aspx, changed by the pairs given.</summary>
     Private Function Fields(ByVal ParamArray changes() As String) As String()
-        Dim f As New List(Of String) From {"DDSchet", schet.ToString(), "NPP", "1", "Data", "010224", "DDKodValOper", "01010",
-            "SumD", "7300,50", "DDNPS", ps.ToString(), "KodValK", "840", "SumK", "80,25", "PrimCl", "выручка"}
-        For i = 0 To changes.Length - 2 Step 2
-            f(f.IndexOf(changes(i)) + 1) = changes(i + 1)
-        Next
-        Return f.ToArray()
+        Return Site.Changed({"DDSchet", schet.ToString(), "NPP", "1", "Data", "010224", "DDKodValOper", "01010",
+            "SumD", "7300,50", "DDNPS", ps.ToString(), "KodValK", "840", "SumK", "80,25", "PrimCl", "выручка"}, changes)
     End Function
 
     <Fact>

@@ -13,35 +13,31 @@ Public Class SvoDraftTests
             "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({1}, {2}, {3}, '{1}/0001/0001/1/0', '1', '840');",
             schet, ps, u.BankId, u.ResidentId))
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", u.Name, "TxLoginPsw", u.Password)
+        s.SignIn(u.Name, u.Password)
         Return s
     End Function
 
     ''' <summary>Inserts a draft (status, creation date) with lines (NPP, N_UVED, PRIM_OPER); answers its id.</summary>
     Private Function NewDraft(ByVal status As String, ByVal created As String, ByVal ParamArray lines() As String) As String
-        Dim sql As String = String.Format("INSERT INTO W3_SPR_VAL_OPR_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) " &
-            "VALUES ({0}, {1}, '{2}', '{3}'); SET @d = LAST_INSERT_ID();", u.BankId, u.ResidentId, status, created)
-        For Each line In lines
-            sql &= "INSERT INTO W3_SPR_VAL_OPR_PROJECT_STR (SPR_ID_PROJECT, NPP, N_UVED, PRIM_OPER, SCHET_ID, D_SPR, DIRECTION, KODOP, VALP, SUMP) " &
-                   "VALUES (@d, " & line & ", " & schet & ", '2024-02-01', '2', '10100', '840', 50);"
-        Next
-        Return Db.Sql(sql & "SELECT @d;")
+        Return Db.NewRows(String.Format("INSERT INTO W3_SPR_VAL_OPR_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) " &
+            "VALUES ({0}, {1}, '{2}', '{3}')", u.BankId, u.ResidentId, status, created),
+            "INSERT INTO W3_SPR_VAL_OPR_PROJECT_STR (SPR_ID_PROJECT, NPP, N_UVED, PRIM_OPER, SCHET_ID, D_SPR, DIRECTION, KODOP, VALP, SUMP) " &
+            "VALUES (@id, {0}, " & schet & ", '2024-02-01', '2', '10100', '840', 50)", lines)
     End Function
 
     Private Function Status(ByVal draft As String) As String
         Return Db.Sql("SELECT STATUS FROM W3_SPR_VAL_OPR_PROJECT WHERE SPR_ID_PROJECT = " & draft)
     End Function
 
+    Private Function Lines(ByVal draft As String) As String
+        Return Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft)
+    End Function
+
     ''' <summary>Fields of a valid operation line for SVOProEdit.aspx, changed by the pairs given.</summary>
     Private Function Fields(ByVal ParamArray changes() As String) As String()
-        Dim f As New List(Of String) From {"NPP", "1", "NUved", "U-1", "DDSchet", schet.ToString(), "Data", "010224",
+        Return Site.Changed({"NPP", "1", "NUved", "U-1", "DDSchet", schet.ToString(), "Data", "010224",
             "DDNaprPlat", "1", "DDKodValOper", "01010", "KodValD", "036", "SumD", "100,50", "DDNPS", ps.ToString(),
-            "KodValK", "840", "SumK", "70,25", "PrimCl", "аванс"}
-        For i = 0 To changes.Length - 2 Step 2
-            f(f.IndexOf(changes(i)) + 1) = changes(i + 1)
-        Next
-        Return f.ToArray()
+            "KodValK", "840", "SumK", "70,25", "PrimCl", "аванс"}, changes)
     End Function
 
     <Fact>
@@ -108,7 +104,7 @@ Public Class SvoDraftTests
         Assert.Contains("№ " & draft & " от 01.03.2024", s.Html)
         s.Click("BtSave", Fields("NPP", "2", "NUved", "U-2", "DDNPS", "-1", "KodValK", "", "SumK", ""))
         Assert.Contains("Валютная операция проекта справки успешно добавлена в базу данных", s.Html)
-        Assert.Equal("2", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("2", Lines(draft))
         Assert.Equal(String.Join(vbTab, "NULL", "NULL", "0.00"), Db.Sql("SELECT PS_ID, VALK, SUMK FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE NPP = 2 AND SPR_ID_PROJECT = " & draft))
         Assert.Equal("WF", Status(draft))
         s.Click("BtClose", "Priz_Delete", "1")
@@ -170,7 +166,7 @@ Public Class SvoDraftTests
         s.Click("BtAddSpr")
         s.Click("BtSave", Fields("NPP", "2", field, value))
         Assert.Contains(message, s.Html)
-        Assert.Equal("1", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("1", Lines(draft))
     End Sub
 
     <Fact>
@@ -189,7 +185,7 @@ Public Class SvoDraftTests
         Assert.Contains("Ошибка! Проект справки имеет статус ''ПРИНЯТ'', внесение изменений запрещено!", s.Html)
         Assert.Contains("Просмотр валютной операции проекта справки", s.Html)
         Assert.DoesNotContain("value=""Сохранить""", s.Html)
-        Assert.Equal("1", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("1", Lines(draft))
     End Sub
 
     <Fact>
@@ -199,10 +195,10 @@ Public Class SvoDraftTests
         s.Get("SVOPro.aspx")
         s.Get("SVOProEdit.aspx?NPP=2")
         s.Click("BtDelete", "Priz_Delete", "0")
-        Assert.Equal("2", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("2", Lines(draft))
         s.Click("BtDelete", "Priz_Delete", "1")
         Assert.EndsWith("SVOPro.aspx", s.Url)
-        Assert.Equal("1", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft))
+        Assert.Equal("1", Lines(draft))
         Assert.Equal("WS", Status(draft))
         s.Get("SVOProEdit.aspx?NPP=1")
         Db.Sql("DELETE FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & draft)
@@ -221,7 +217,7 @@ Public Class SvoDraftTests
         s.Click("BtDelete", "Priz_Delete", "1")
         Assert.Contains("Проект справки был успешно удалён из базы данных.", s.Html)
         Assert.Equal("", Status(gone))
-        Assert.Equal("0", Db.Sql("SELECT COUNT(*) FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & gone))
+        Assert.Equal("0", Lines(gone))
         Assert.Contains("Список проектов справок (1)", s.Html)
         Db.Sql("UPDATE W3_SPR_VAL_OPR_PROJECT SET STATUS = 'A' WHERE SPR_ID_PROJECT = " & kept)
         s.Click("BtDelete", "Priz_Delete", "1")

@@ -20,13 +20,9 @@ Public Class VkScreensTests
     ''' bank chosen, the working connection; then the main window as AppMain opens it.</summary>
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("ru-RU")
-        Directory.CreateDirectory(windir)
-        File.WriteAllText(Path.Combine(windir, "BCCAS.INI"), String.Format("[CONNECTION]{0}SQLServerName=127.0.0.1,{1}{0}DataBaseName={2}{0}UserTmp_ID={3}{0}UserTmp_PW={4}{0}",
-            vbCrLf, Env("SQL_PORT"), Env("DB_NAME"), Env("DB_USER"), Env("DB_PASSWORD")))
-        Environment.SetEnvironmentVariable("WINDIR", windir)
-        Db.Sql(String.Format("INSERT INTO BANKS (BANK_ID, NAMEB, REGNB) VALUES ({0}, 'Банк {0}', 'R{0}');" &
-            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER) VALUES ({0}, 1, 'ООО Альфа {0}'), ({0}, 2, 'ЗАО Бета {0}');" &
-            "INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('vk{0}', 'pw', 'USER', {0});", bank))
+        Desktop.UseWindir(windir)
+        Desktop.NewBank(bank)
+        Db.Sql(String.Format("INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('vk{0}', 'pw', 'USER', {0});", bank))
         d = New Dialogs()
         Assert.Equal(0, W3_VK.Common.ReadBCCASINI())
         gAppUserName = "vk" & bank : gAppUserPassword = "pw"
@@ -43,10 +39,6 @@ Public Class VkScreensTests
         For Each f In Application.OpenForms.Cast(Of Form)().ToList() : f.Dispose() : Next
         d.Dispose()
     End Sub
-
-    Private Shared Function Env(ByVal name As String) As String
-        Return Environment.GetEnvironmentVariable(name)
-    End Function
 
     ''' <summary>A supporting-documents draft (status F) of the client, with lines "(NPP, 'N_GTD', SUMP, 'D_DOC')".</summary>
     Private Function Draft(ByVal resident As Integer, ByVal ParamArray lines() As String) As Integer

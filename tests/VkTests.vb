@@ -23,13 +23,9 @@ Public Class VkTests
     ''' and its operator (role USER); BCCAS.INI in a Windows directory of the test's own.</summary>
     Public Sub New()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("ru-RU")
-        Directory.CreateDirectory(windir)
-        File.WriteAllText(Path.Combine(windir, "BCCAS.INI"), String.Format("[CONNECTION]{0}SQLServerName=127.0.0.1,{1}{0}DataBaseName={2}{0}UserTmp_ID={3}{0}UserTmp_PW={4}{0}",
-            vbCrLf, Env("SQL_PORT"), Env("DB_NAME"), Env("DB_USER"), Env("DB_PASSWORD")))
-        Environment.SetEnvironmentVariable("WINDIR", windir)
-        Db.Sql(String.Format("INSERT INTO BANKS (BANK_ID, NAMEB, REGNB) VALUES ({0}, 'Банк {0}', 'R{0}');" &
-            "INSERT INTO RESIDENTS (BANK_ID, RESIDENT_ID, NAMER) VALUES ({0}, 1, 'ООО Альфа {0}'), ({0}, 2, 'ЗАО Бета {0}');" &
-            "INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('{1}', 'pw', 'USER', {0});" &
+        Desktop.UseWindir(windir)
+        Desktop.NewBank(bank)
+        Db.Sql(String.Format("INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('{1}', 'pw', 'USER', {0});" &
             "INSERT INTO SCHET VALUES ({2}, {0}, 1, '40702840{2}', '840'), ({3}, {0}, 1, '40702810{3}', '810'), ({4}, {0}, 1, '40702810{4}', '810');" &
             "INSERT INTO PS (PS_ID, BANK_ID, RESIDENT_ID, N_PS, TYPE, KVALK) VALUES ({5}, {0}, 1, '{5:D8}/1001/0000/1/0', '1', '840');" &
             "INSERT IGNORE INTO VALW VALUES ('840', 'Доллар США'), ('643', 'Российский рубль');" &
@@ -48,10 +44,6 @@ Public Class VkTests
             Application.DoEvents()
         End Try
     End Sub
-
-    Private Shared Function Env(ByVal name As String) As String
-        Return Environment.GetEnvironmentVariable(name)
-    End Function
 
     ''' <summary>A draft of the first client ("VAL_OPR", "RUB" or "CONFIRM") with one line; answers its number.</summary>
     Private Function Draft(ByVal kind As String, ByVal status As String, Optional ByVal account As Integer = 0) As Integer
@@ -82,8 +74,7 @@ Public Class VkTests
         Db.Sql("INSERT INTO W3_USERS (BANK_ID, RESIDENT_ID, W3_USER_ID, W3_USER_PW, D_BEG, D_END) VALUES (" & bank & ", 1, 'w" & bank &
                "', 'pw', CURDATE() - INTERVAL 1 DAY, CURDATE() + INTERVAL 1 YEAR);")
         Dim s As New Site()
-        s.Get("main.aspx")
-        s.Click("BtLogin", "TxLoginName", "w" & bank, "TxLoginPsw", "pw")
+        s.SignIn("w" & bank, "pw")
         Return s
     End Function
 
@@ -116,43 +107,12 @@ Public Class VkTests
 
     ' ---- the start ----
 
-    ''' <summary>Starts the program itself (its refusals end the process), types into the sign-in form with xdotool and
-    ''' presses Enter in each window; answers the titles of the windows it showed.</summary>
+    ''' <summary>Starts the program itself under the test's Windows directory; answers the titles of the windows it showed.</summary>
     Private Function RunProgram(ByVal name As String, ByVal password As String) As List(Of String)
         Dim psi As New ProcessStartInfo("mono", """" & GetType(FrmMain).Assembly.Location & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("WINDIR") = windir
         psi.EnvironmentVariables("LANG") = "ru_RU.UTF-8"
-        Dim titles As New List(Of String)
-        ' Mono names no process on its windows: the windows already there are not the program's
-        Dim handled As New HashSet(Of String)(Xdotool("search --maxdepth 1 --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries))
-        Using p = Process.Start(psi)
-            Dim until = DateTime.Now.AddSeconds(40)
-            While Not p.HasExited AndAlso DateTime.Now < until
-                For Each w In Xdotool("search --maxdepth 1 --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                    Dim title = Xdotool("getwindowname " & w)
-                    If title = "" OrElse Not handled.Add(w) Then Continue For
-                    titles.Add(title)
-                    Xdotool("windowfocus --sync " & w)
-                    Thread.Sleep(300)
-                    If titles.Count = 1 Then Xdotool("type " & name) : Xdotool("key Return") : Xdotool("type " & password)
-                    Xdotool("key Return")
-                Next
-                Thread.Sleep(200)
-            End While
-            If Not p.HasExited Then p.Kill()
-            Assert.True(p.WaitForExit(5000), "the program did not end")
-        End Using
-        Return titles
-    End Function
-
-    Private Shared Function Xdotool(ByVal args As String) As String
-        Dim psi As New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        psi.StandardOutputEncoding = System.Text.Encoding.UTF8
-        Using p = Process.Start(psi)
-            Dim output = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return output.Trim()
-        End Using
+        Return Desktop.RunProgram(psi, name, password)
     End Function
 
     <Fact>

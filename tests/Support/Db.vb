@@ -31,6 +31,15 @@ Public Module Db
         Return last
     End Function
 
+    ''' <summary>Runs the header's INSERT, then the line INSERT once a line ({0}: the line's values, @id: the header's new id); answers the id.</summary>
+    Public Function NewRows(ByVal header As String, ByVal lineInsert As String, ByVal ParamArray lines() As String) As String
+        Dim statements As String = header & "; SET @id = LAST_INSERT_ID();"
+        For Each line In lines
+            statements &= String.Format(lineInsert, line) & ";"
+        Next
+        Return Sql(statements & "SELECT @id;")
+    End Function
+
     ''' <summary>Inserts a fresh bank, a client of it and its web user (valid today, not blocked).</summary>
     Public Function NewWebUser() As WebUser
         Dim u As New WebUser With {.BankId = NewId(), .ResidentId = NewId(), .Name = "u" & NewId(), .Password = "pw" & NewId()}

@@ -51,6 +51,26 @@ Public Class Site
         Return Post(all.ToArray())
     End Function
 
+    ''' <summary>Signs in on main.aspx with the user's name and password.</summary>
+    Public Function SignIn(ByVal name As String, ByVal password As String) As String
+        [Get]("main.aspx")
+        Return Click("BtLogin", "TxLoginName", name, "TxLoginPsw", password)
+    End Function
+
+    ''' <summary>The first __doPostBack target of the last page that matches the pattern.</summary>
+    Public Function PostBackTarget(ByVal pattern As String) As String
+        Return Regex.Match(Html, "__doPostBack\((?:'|&#39;)(" & pattern & ")(?:'|&#39;)").Groups(1).Value
+    End Function
+
+    ''' <summary>The fields (name, value, ...) with the values of the names in changes (name, value, ...) replaced.</summary>
+    Public Shared Function Changed(ByVal fields() As String, ByVal ParamArray changes() As String) As String()
+        Dim f As New List(Of String)(fields)
+        For i = 0 To changes.Length - 2 Step 2
+            f(f.IndexOf(changes(i)) + 1) = changes(i + 1)
+        Next
+        Return f.ToArray()
+    End Function
+
     ''' <summary>Raises a server event the way __doPostBack does (link buttons, grid pages, auto-postback lists).</summary>
     Public Function PostBack(ByVal target As String, ByVal argument As String, ParamArray ByVal fields() As String) As String
         Dim all As New List(Of String)(fields)
