@@ -110,8 +110,14 @@ windir() {
 display() {
   [ -n "${DISPLAY:-}" ] && return 0
   export DISPLAY=${VK_DISPLAY:-:91}
-  [ -e "/tmp/.X11-unix/X${DISPLAY#:}" ] || { setsid nohup Xvfb "$DISPLAY" -screen 0 1280x1024x24 >"$RUN/xvfb.log" 2>&1 \
-    </dev/null & sleep 1; }
+  local n=${DISPLAY#:} pid
+  # a lock and socket left by an X server that no longer runs would hide the display: start one afresh then
+  pid=$(tr -d ' ' <"/tmp/.X$n-lock" 2>/dev/null || true)
+  if [ -z "$pid" ] || ! grep -qs '^X' "/proc/$pid/comm"; then
+    rm -f "/tmp/.X$n-lock" "/tmp/.X11-unix/X$n"
+    setsid nohup Xvfb "$DISPLAY" -screen 0 1280x1024x24 >"$RUN/xvfb.log" 2>&1 </dev/null &
+    for _ in $(seq 50); do [ -S "/tmp/.X11-unix/X$n" ] && break; sleep 0.2; done
+  fi
   echo "display: $DISPLAY (virtual)"
 }
 # W3ADMIN: sign in as a desktop user of role ADMIN (table USERS; README).
