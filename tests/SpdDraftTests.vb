@@ -140,7 +140,7 @@ Public Class SpdDraftTests
     End Sub
 
     <Fact>
-    Public Sub Delete_a_line_after_confirmation()
+    Public Sub Delete_a_line_after_confirmation_and_the_draft_with_its_last_line()
         Dim u As WebUser = Nothing, ps As Integer
         Dim s = SignInWithPassport(u, ps)
         Dim draft = NewDraft(u, ps, "F", "2024-05-01", "1, '04', '', 30, NULL", "2, '04', '', 40, NULL")
@@ -152,6 +152,11 @@ Public Class SpdDraftTests
         Assert.EndsWith("SPDPro.aspx", s.Url)
         Assert.Contains("Найдено всего подтверждающих документов по текущему проекту справки: 1", s.Html)
         Assert.Equal("WF", Status(draft))
+        ' the draft goes with its last line
+        s.Get("SPDProEdit.aspx?NPP=1")
+        s.Click("BtDelete", "Priz_Delete", "1")
+        Assert.Contains(ps & "/0001/0001/1/1 (проектов: 0)", s.Html)
+        Assert.Equal("", Status(draft))
     End Sub
 
     <Fact>

@@ -319,6 +319,7 @@ Public Class SPD
         DDListPSHide.SelectedIndex = DDListPS.SelectedIndex
         Session("N_PS") = DDListPSHide.SelectedItem.Text.ToString
         Session("PS_ID") = DDListPS.SelectedValue.ToString
+        HLDetailPS.NavigateUrl = "PSDetail.aspx?PS_ID=" & Session("PS_ID").ToString
         ' Certificate selections from the previous passport no longer apply.
         Session("SprPD_ID") = Nothing
         Session("SprPDPro_ID") = Nothing

@@ -191,7 +191,8 @@ BEGIN
     END IF;
 END //
 
--- Deletes one line of a draft (RC 11 if there is none, 140 if the draft is accepted); the draft goes back in work.
+-- Deletes one line of a draft (RC 11 if there is none, 140 if the draft is accepted); the draft goes back in work,
+-- and a draft left without lines goes too (the list page can neither show nor delete an empty draft).
 DROP PROCEDURE IF EXISTS W3_SPR_CONFIRM_PROJECT_DELETE_STR //
 CREATE PROCEDURE W3_SPR_CONFIRM_PROJECT_DELETE_STR(IN p_BANK_ID INT, IN p_RESIDENT_ID INT, IN p_PS_ID INT,
     IN p_SPR_ID_PROJECT INT, IN p_NPP INT, OUT p_RC INT)
@@ -208,6 +209,8 @@ BEGIN
         DELETE FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = p_SPR_ID_PROJECT AND NPP = p_NPP;
         UPDATE W3_SPR_CONFIRM_PROJECT SET STATUS = IF(STATUS = 'F', 'WF', IF(STATUS IN ('S', 'N'), 'WS', STATUS))
          WHERE SPR_ID_PROJECT = p_SPR_ID_PROJECT;
+        DELETE FROM W3_SPR_CONFIRM_PROJECT WHERE SPR_ID_PROJECT = p_SPR_ID_PROJECT
+           AND NOT EXISTS (SELECT 1 FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = p_SPR_ID_PROJECT);
         SET p_RC = 0;
     END IF;
 END //
