@@ -213,17 +213,19 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Public Sub Edit_a_web_user_and_block_it()
-        Dim w = WebUser(1)
+    Public Sub Edit_a_web_user_and_block_it_then_save_the_same_card_again()
+        Dim other = WebUser(1), w = WebUser(1)
         Dim main = SignIn(admin, "pw" & bank)
         SelectUser(w)
         OnCard(main, "BtnEDIT", Sub(f)
                                     Dialogs.Ctl(Of CheckBox)(f, "ChBBLK").Checked = True
                                     FillAndSave(f, "ЗАО Бета " & bank, w, "p" & w, "10.01.2024", "20.06.2032")
+                                    FillAndSave(f, Nothing, w & "r", "p" & w, "10.01.2024", "20.07.2032")
                                 End Sub)
-        Assert.NotNull(d.Message("Изменения сохранены."))
-        Assert.Equal("2" & vbTab & "2032-06-20" & vbTab & "*", Stored(w, "RESIDENT_ID, D_END, BLK_FLAG"))
-        Assert.Equal("Блокирован", FrmMain.FGRID(SelectUser(w), 6))
+        Assert.Equal({"Изменения сохранены.", "Изменения сохранены."}, d.Messages.Select(Function(m) m.Trim()).ToArray())
+        Assert.Equal("2" & vbTab & "2032-07-20" & vbTab & "*", Stored(w & "r", "RESIDENT_ID, D_END, BLK_FLAG"))
+        Assert.Equal("1" & vbTab & "2031-05-20" & vbTab & "NULL", Stored(other, "RESIDENT_ID, D_END, BLK_FLAG"))
+        Assert.Equal("Блокирован", FrmMain.FGRID(SelectUser(w & "r"), 6))
     End Sub
 
     <Fact>

@@ -225,8 +225,11 @@ ERR_DEMO:
 			
 			' This runs after the Finally has closed gConString, because FillUsersKlientBank opens
 			' the same connection itself. The grid is reloaded whatever RC came back, and also
-			' after an error.
+			' after an error; it stays on the user of the open card (rows are in W3_ID order, and the
+			' user may be gone), which the card's next save updates.
+			Dim Row As Integer = FrmMain.FGRID.CurrentRowIndex
 			FillUsersKlientBank()
+			If Row < CType(FrmMain.FGRID.DataSource, DataSet).Tables("KLIENTS").Rows.Count Then FrmMain.FGRID.CurrentRowIndex = Row
 		End If
 	End Sub
 	
