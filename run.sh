@@ -112,7 +112,7 @@ display() {
   export DISPLAY=${VK_DISPLAY:-:91}
   local n=${DISPLAY#:} pid
   # a lock and socket left by an X server that no longer runs would hide the display: start one afresh then
-  pid=$(tr -d ' ' <"/tmp/.X$n-lock" 2>/dev/null || true)
+  pid=$(tr -d ' ' 2>/dev/null <"/tmp/.X$n-lock" || true)
   if [ -z "$pid" ] || ! grep -qs '^X' "/proc/$pid/comm"; then
     rm -f "/tmp/.X$n-lock" "/tmp/.X11-unix/X$n"
     setsid nohup Xvfb "$DISPLAY" -screen 0 1280x1024x24 >"$RUN/xvfb.log" 2>&1 </dev/null &
@@ -120,16 +120,21 @@ display() {
   fi
   echo "display: $DISPLAY (virtual)"
 }
+# Russian typed into the desktop programs needs the ru_RU.UTF-8 locale (Debian's locales package): made when missing.
+russian() {
+  locale -a | grep -qix 'ru_RU\.utf-\?8' || localedef -i ru_RU -f UTF-8 ru_RU.UTF-8 ||
+    echo "ru_RU.UTF-8 is missing: install Debian's locales package (README)" >&2
+}
 # W3ADMIN: sign in as a desktop user of role ADMIN (table USERS; README).
 admin() {
   dotnet build 002_W3ADMIN/src/W3ADMIN.vbproj -nologo -v q -clp:ErrorsOnly
-  db && windir && display
+  db && windir && display && russian
   LANG=ru_RU.UTF-8 LC_CTYPE=C.UTF-8 mono 002_W3ADMIN/src/bin/W3ADMIN.exe
 }
 # W3VK: sign in as a desktop user of role USER; the start ends at the program key check (README).
 vk() {
   dotnet build 003_W3VK/src/W3VK.vbproj -nologo -v q -clp:ErrorsOnly
-  db && windir && display
+  db && windir && display && russian
   LANG=ru_RU.UTF-8 LC_CTYPE=C.UTF-8 mono 003_W3VK/src/bin/W3VK.exe
 }
 

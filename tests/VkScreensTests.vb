@@ -59,6 +59,9 @@ Public Class VkScreensTests
                             If Not f.IsDisposed Then f.Close()
                         End Sub)
         item.PerformClick()
+        ' a window shown without ShowDialog gets its action from the message loop
+        Dim until = DateTime.Now.AddSeconds(10)
+        While Not shown AndAlso DateTime.Now < until : Application.DoEvents() : End While
         Assert.True(shown)
     End Sub
 
@@ -151,14 +154,19 @@ Public Class VkScreensTests
     End Sub
 
     <Fact>
-    Public Sub SortCriteria_FieldChosenTwiceRefused()
+    Public Sub SortCriteria_FieldChosenTwiceRefused_ClosingHandsBackTheMainWindowAndKeepsTheChoices()
+        Dim sort As FrmVAL_OPR_Sort = Nothing
         OnDialog(Of FrmVAL_OPR_Sort)(main.MnuSort,
             Sub(f)
+                sort = f
                 f.cmbFieldFoSort1.SelectedIndex = 2 : f.cmbFieldFoSort2.SelectedIndex = 2
                 f.btnPrint.PerformClick()
                 f.cmbFieldFoSort2.SelectedIndex = 3 : f.cmbFieldFoSort3.SelectedIndex = 1
                 f.btnPrint.PerformClick()
             End Sub)
         Assert.Equal({"Проверьте, что поле 'Сортировать по' не является тем же."}, d.Messages.ToArray())
+        Assert.True(main.Enabled, "the main window stays disabled")
+        main.MnuSort.PerformClick()
+        Assert.Equal({2, 3, 1}, {sort.cmbFieldFoSort1.SelectedIndex, sort.cmbFieldFoSort2.SelectedIndex, sort.cmbFieldFoSort3.SelectedIndex})
     End Sub
 End Class

@@ -450,7 +450,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub MnuSort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuSort.Click
-        FFrmVAL_OPR_Sort.ShowDialog()
+        FFrmVAL_OPR_Sort.Show()
     End Sub
 
     Private Sub MnuCalendar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuCalendar.Click
