@@ -94,6 +94,14 @@ Public Class CertificateTests
         Assert.Contains("UV-MAR-2", s.Html)
         Assert.Contains("250,25", s.Html)
         Assert.Contains("4070284000000" & schet, s.Html)
+        ' a filter that finds nothing disables the list; the next one, whose first certificate has no lines, enables it again
+        NewCertificate("SPR_VAL_OPR", "", head & "'2024-06-01'", strCols)
+        s.Get("SVO.aspx")
+        s.Click("BtFlt", "DataS", "010120", "DataPo", "020120", "Sort", "DESC")
+        Assert.Matches("<select[^>]*DDListSPD[^>]*disabled", s.Html)
+        s.Click("BtFlt", "DataS", "", "DataPo", "")
+        Assert.Contains("По текущей справке данных не найдено!", s.Html)
+        Assert.DoesNotMatch("<select[^>]*DDListSPD[^>]*disabled", s.Html)
     End Sub
 
     <Fact>

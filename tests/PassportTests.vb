@@ -137,6 +137,8 @@ Public Class PassportTests
     Public Sub Statement_needs_a_current_passport()
         s.Get("VBK.aspx")
         Assert.Contains("Необходимо выбрать Паспорт сделки!", s.Html)
+        s.Get("VBKDetail.aspx")
+        Assert.Contains("Необходимо выбрать Паспорт сделки!", s.Html)
     End Sub
 
     <Theory>

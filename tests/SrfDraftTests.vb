@@ -133,6 +133,22 @@ Public Class SrfDraftTests
     End Sub
 
     <Fact>
+    Public Sub A_receipt_saved_in_one_window_stays_in_its_draft_while_another_window_chooses_another_draft()
+        Dim s = SignIn()
+        Dim older = NewDraft("WF", "2024-03-01 10:00", "1, 'R-OLD', NULL"), newer = NewDraft("WF", "2024-05-01 10:00", "1, 'R-NEW', NULL")
+        s.Get("SRFPro.aspx")
+        s.PostBack("DDListSPD", "", "DDListSPD", older)
+        s.Get("SRFProEdit.aspx?NPP=1")
+        Dim other As New Site With {.Cookies = s.Cookies}
+        other.Get("SRFPro.aspx")
+        other.PostBack("DDListSPD", "", "DDListSPD", newer)
+        s.Click("BtSave", "SumD", "5100,5", "Priz_Changes", "1")
+        Assert.Contains("Изменения успешно записаны в базу данных.", s.Html)
+        Assert.Equal("5100.50", Db.Sql("SELECT SUM_RUB FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & older))
+        Assert.Equal("5000.00", Db.Sql("SELECT SUM_RUB FROM W3_SPR_RUB_PROJECT_STR WHERE SPR_ID_PROJECT = " & newer))
+    End Sub
+
+    <Fact>
     Public Sub Detail_page_shows_the_drafts_receipts()
         Dim s = SignIn()
         Dim draft = NewDraft("WF", "2024-03-01 10:00", "1, 'R-DETAIL-1', NULL", "2, 'R-DETAIL-2', NULL")

@@ -71,6 +71,13 @@ Public Class SvoDraftTests
         Assert.Contains("№ " & may & " от 01.05.2024", s.Html)
         s.Click("BtFlt", "DataS", "0103", "DDStatusPro", "")
         Assert.Contains("Ошибка! Дата представления справки ''с'' должна быть по формату ДДММГГ !", s.Html)
+        ' a filter that finds nothing disables the list; the next one, whose first draft has no lines, enables it again
+        NewDraft("WF", "2024-06-01 10:00")
+        s.Click("BtFlt", "DataS", "010120", "DataPo", "020120")
+        Assert.Matches("<select[^>]*DDListSPD[^>]*disabled", s.Html)
+        s.Click("BtFlt", "DataS", "", "DataPo", "")
+        Assert.Contains("По текущему проекту справки данных не найдено!", s.Html)
+        Assert.DoesNotMatch("<select[^>]*DDListSPD[^>]*disabled", s.Html)
     End Sub
 
     <Fact>

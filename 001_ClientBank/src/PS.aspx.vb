@@ -669,7 +669,7 @@ Public Class PS
     Public Function CheckDate(ByVal txt) As Boolean
         'Проверка неправильного задания данных в некоторых полях
         Dim stxt As String
-        stxt = CStr(txt.text)
+        stxt = Trim(CStr(txt.text))
 
         Try
             Dim D As DateTime = DateTime.ParseExact(stxt, "ddMMyy", Nothing)

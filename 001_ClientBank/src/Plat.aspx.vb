@@ -226,7 +226,7 @@ Public Class Plat
 			End If
 		Catch e As Exception
 			ErrTxt.CssClass = "TextRed"
-			ErrTxt.Text = e.Message.ToString + "<BR>" + e.ToString
+			ErrTxt.Text = e.Message.ToString + "<BR>"
 		Finally
 			' The table can go once DataBind has built the grid items.
 			da.Dispose()
@@ -328,7 +328,7 @@ Public Class Plat
 	''' "310224" (no 31 February) fail.
 	''' </summary>
 	Function CheckDate(ByVal txtBox) As Boolean
-		Dim wDateStr As String = txtBox.text
+		Dim wDateStr As String = Trim(txtBox.text)
 		Try
 			Dim wDateNew As DateTime = DateTime.ParseExact(wDateStr, "ddMMyy", Nothing)
 			Return True

@@ -272,6 +272,7 @@ Public Class SPD
                     ErrTxt.Text = "По текущей справке данных не найдено!"
                     ErrTxt.CssClass = "TextRedN"
                     grdPS.Visible = False 'не отображаем на экране грид
+                    DDListSPD.Enabled = True : HLDetailSPD.Enabled = False
                     Session("SprPD_ID") = Nothing
                     ' Exit Sub inside Try still runs Finally, so the command and connection are
                     ' released.
@@ -397,11 +398,11 @@ Public Class SPD
     End Sub
 
     ''' <summary>
-    ''' Returns True only for text in the exact ddMMyy form that GetListSPD parses. The argument is
-    ''' late-bound and must expose a text property.
+    ''' Returns True only for text that, trimmed as SaveFltSPD saves it, is in the exact ddMMyy form
+    ''' that GetListSPD parses. The argument is late-bound and must expose a text property.
     ''' </summary>
     Function CheckDate(ByVal txt As Object) As Boolean
-        Dim dt As String = txt.text      'Получаем значение заданного элемента
+        Dim dt As String = Trim(txt.text)     'Получаем значение заданного элемента
         Try
             Dim d As DateTime
             d = Date.ParseExact(dt, "ddMMyy", Nothing)

@@ -278,6 +278,7 @@ Public Class SPDPro
                     BtAddSpr.Visible = False
                     BtEndVvod.Visible = False
                     HLDetailSPD.Enabled = False
+                    DDListSPD.Enabled = True
                 Else
                     ErrTxt.Text = "Найдено всего подтверждающих документов по текущему проекту справки: " + mytable_cl.Rows.Count.ToString
                     ErrTxt.CssClass = "TextB"
@@ -501,7 +502,7 @@ Public Class SPDPro
     ''' through its text property.
     ''' </summary>
     Public Function CheckDate(ByVal txt As Object) As Boolean
-        Dim s As String = CType(txt.text, String)
+        Dim s As String = Trim(CType(txt.text, String))
         Try
             Dim dt As Date = Date.ParseExact(s, "ddMMyy", Nothing)
             Return True
@@ -595,9 +596,12 @@ Public Class SPDPro
     Private Sub BtEndVvod_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtEndVvod.Click
         ' An empty string also blocks the submit here.
         If Not Session("SprPDPro_ID") = Nothing Then
+            ErrTxt.Text = ""
             ProjectToBank()
+            Dim ErrToBank As String = ErrTxt.Text
             GetListSPD()
             GetDetailSPD()
+            If ErrToBank <> "" Then ErrTxt.Text = ErrToBank & ErrTxt.Text : ErrTxt.CssClass = "TextRed"
         End If
     End Sub
     Private Sub BtAddPro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtAddPro.Click

@@ -1,8 +1,9 @@
 Imports System.Data.SqlClient
 ''' <summary>
 ''' Adds, edits, views and deletes one line (NPP) of a draft certificate. The certificate is
-''' identified by Session SprPDPro_ID, the deal passport by Session PS_ID, and bank and resident by
-''' Session rUser. The hidden fields keep the mode and the original keys across postbacks.
+''' identified by Session SprPDPro_ID when the page opens (then by SPR_ID_PROJECT_SAVE), the deal
+''' passport by Session PS_ID, and bank and resident by Session rUser. The hidden fields keep the
+''' mode and the original keys across postbacks.
 ''' </summary>
 Public Class SPDProEdit
     Inherits System.Web.UI.Page
@@ -332,7 +333,7 @@ Public Class SPDProEdit
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "BANK_ID", DataRowVersion.Current, Session.Item("rUser").item("BANK_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session.Item("rUser").item("RESIDENT_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "PS_ID", DataRowVersion.Current, Session.Item("PS_ID").ToString()))
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session.Item("SprPDPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP_SAVE.Value.Trim.ToString()))
 
         Dim da As New SqlDataAdapter(cmd1)
@@ -437,7 +438,7 @@ Public Class SPDProEdit
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "BANK_ID", DataRowVersion.Current, Session.Item("rUser").item("BANK_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session.Item("rUser").item("RESIDENT_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "PS_ID", DataRowVersion.Current, Session.Item("PS_ID").ToString()))
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session.Item("SprPDPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         ' @NPP carries the number as typed and @NPP_ORIGINAL the number the line was loaded with.
         ' This lets an update renumber the line. A clash with another line comes back as RC 130.
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP.Text.ToString()))
@@ -536,7 +537,7 @@ Public Class SPDProEdit
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "BANK_ID", DataRowVersion.Current, Session.Item("rUser").item("BANK_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session.Item("rUser").item("RESIDENT_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "PS_ID", DataRowVersion.Current, Session.Item("PS_ID").ToString()))
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session.Item("SprPDPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP_SAVE.Value.Trim.ToString()))
 
         cmd1.Parameters.Add(New SqlParameter("@RC", SqlDbType.Int, 4, ParameterDirection.Output, False, 0, 0, "RC", DataRowVersion.Current, Nothing))
@@ -654,8 +655,8 @@ Public Class SPDProEdit
                 'Присвоим новые значения данных в скрытых полях
                 NPP_SAVE.Value = NPP.Text.ToString()
                 ' @SPR_ID_PROJECT_NEW is read before GetSpr replaces cmd1. The new project ID goes
-                ' into both the hidden field and Session, because GetSpr, UpdateSpr and DeleteSpr
-                ' take SprPDPro_ID from Session.
+                ' into both the hidden field, which GetSpr, UpdateSpr and DeleteSpr read, and
+                ' Session.
                 SPR_ID_PROJECT_SAVE.Value = cmd1.Parameters("@SPR_ID_PROJECT_NEW").Value
 
                 Session.Item("SprPDPro_ID") = SPR_ID_PROJECT_SAVE.Value.Trim.ToString

@@ -307,6 +307,7 @@ Public Class SRFPro
                     BtAddSpr.Visible = False
                     BtEndVvod.Visible = False
                     HLDetailSPD.Enabled = False
+                    DDListSPD.Enabled = True
                 Else
                     ' This assignment replaces any error text GetListSRF left in ErrTxt, which is
                     ' why DeletePro adds its own message in front only after calling this method.
@@ -624,7 +625,7 @@ Public Class SRFPro
     ''' because day 31 does not exist in month 02, and "1234567" fails on length.
     ''' </summary>
     Function CheckDate(ByVal txtCtl As Object) As Boolean
-        Dim strngDate As String = txtCtl.text
+        Dim strngDate As String = Trim(txtCtl.text)
         Try
             Dim dt As DateTime
             dt = DateTime.ParseExact(strngDate, "ddMMyy", Nothing)
@@ -710,9 +711,12 @@ Public Class SRFPro
         ' Not has lower precedence than =, so this reads as Not (Session("SprRFPro_ID") =
         ' Nothing).
         If Not Session("SprRFPro_ID") = Nothing Then
+            ErrTxt.Text = ""
             ProjectToBank()
+            Dim ErrToBank As String = ErrTxt.Text
             GetListSRF()
             GetDetailSRF()
+            If ErrToBank <> "" Then ErrTxt.Text = ErrToBank & ErrTxt.Text : ErrTxt.CssClass = "TextRed"
         End If
 
     End Sub

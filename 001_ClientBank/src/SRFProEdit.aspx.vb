@@ -338,7 +338,7 @@ Public Class SRFProEdit
         End Try
     End Sub
     ''' <summary>
-    ''' Loads the line keyed by the session draft id and NPP_SAVE, fills the form and shows the Save
+    ''' Loads the line keyed by the page's draft id (SPR_ID_PROJECT_SAVE) and NPP_SAVE, fills the form and shows the Save
     ''' and Delete buttons. Only the first returned row is used.
     ''' </summary>
     Private Sub GetSpr()
@@ -351,7 +351,7 @@ Public Class SRFProEdit
         cmd1.Connection = con1
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString()))
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session("SprRFPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP_SAVE.Value.Trim().ToString()))
 
         Dim oDataAdapter As New SqlDataAdapter(cmd1)
@@ -418,8 +418,9 @@ Public Class SRFProEdit
                 PrimOper.Text = oDataTable.Rows(0)("PRIM_OPER").ToString()
                 PrimCl.Text = oDataTable.Rows(0)("PRIM_CLIENT").ToString()
 
-                ' Status "A" is an accepted draft, which opens read-only.
-                If oDataTable.Rows(0)("STATUS").ToString().Trim() = "A" Then
+                ' Status "A" is an accepted draft, which opens read-only; so does a line whose lookup
+                ' list came back empty (the list's loader made the form read-only already).
+                If oDataTable.Rows(0)("STATUS").ToString().Trim() = "A" Or DDSchet.Items.Count = 0 Or DDKodValOper.Items.Count = 0 Or DDNPS.Items.Count = 0 Then
                     StatusA()
                 End If
             End If
@@ -527,7 +528,7 @@ Public Class SRFProEdit
 
                 'Получаем параметры для обновления
                 NPP_SAVE.Value = NPP.Text.ToString()
-                ' GetSpr reads the draft id from Session("SprRFPro_ID") and the line number from
+                ' GetSpr reads the draft id from SPR_ID_PROJECT_SAVE and the line number from
                 ' NPP_SAVE, so both must hold the new keys before it runs. The id is taken from
                 ' @SPR_ID_PROJECT_NEW in both insert modes, so the procedure has to fill it even
                 ' when the line goes into an existing draft.
@@ -565,7 +566,7 @@ Public Class SRFProEdit
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString()))
 
         'Номер проекта справки
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session("SprRFPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP.Text.ToString()))
         'Номер пп оригинал
         cmd1.Parameters.Add(New SqlParameter("@NPP_ORIGINAL", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP_ORIGINAL", DataRowVersion.Current, NPP_SAVE.Value.Trim().ToString()))
@@ -639,7 +640,7 @@ Public Class SRFProEdit
         End Try
     End Sub
     ''' <summary>
-    ''' Deletes the line by the session draft id and NPP_SAVE, not by the number typed into the NPP
+    ''' Deletes the line by the page's draft id and NPP_SAVE, not by the number typed into the NPP
     ''' box.
     ''' </summary>
     Private Sub DeleteSpr()
@@ -652,7 +653,7 @@ Public Class SRFProEdit
         cmd1.Connection = con1
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString()))
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, Session("SprRFPro_ID").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "SPR_ID_PROJECT", DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@NPP", SqlDbType.Int, 4, ParameterDirection.Input, True, 0, 0, "NPP", DataRowVersion.Current, NPP_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New SqlParameter("@RC", SqlDbType.Int, 4, ParameterDirection.Output, False, 0, 0, "RC", DataRowVersion.Current, Nothing))
 

@@ -172,7 +172,7 @@ Public Class SVO
                 If dt.Rows.Count <= 0 Then
                     ErrTxt.Text += "По текущей справке данных не найдено!"
                     ErrTxt.CssClass = "TextRedN"
-                    grdPS.Visible = False
+                    grdPS.Visible = False : DDListSPD.Enabled = True : HLDetailSPD.Enabled = False
                     ' This is cleared so the next list load falls back to the first item.
                     Session("SprVO_ID") = Nothing
                 Else
@@ -255,7 +255,7 @@ Public Class SVO
     Public Function CheckDate(ByVal txt) As Boolean
         Dim Str1 As String
         Dim CheckDV As Date
-        Str1 = txt.text
+        Str1 = Trim(txt.text)
         Try
             CheckDV = DateTime.ParseExact(Str1, "ddMMyy", Nothing)
             CheckDate = True

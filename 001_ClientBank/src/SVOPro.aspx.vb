@@ -223,6 +223,7 @@ Public Class SVOPro
                     BtAddSpr.Visible = False
                     BtEndVvod.Visible = False
                     HLDetailSPD.Enabled = False
+                    DDListSPD.Enabled = True
                 Else
                     ErrTxt.Text = "Найдено всего валютных операций по текущему проекту справки: " + dt.Rows.Count.ToString()
                     ErrTxt.CssClass = "TextB"
@@ -465,7 +466,7 @@ Public Class SVOPro
     ''' six-digit day, month, two-digit year form passes; separators or missing digits fail.
     ''' </summary>
     Public Function CheckDate(ByVal txt) As Boolean
-        Dim s As String = txt.text
+        Dim s As String = Trim(txt.text)
         Dim dat As Date
         Try
             dat = System.DateTime.ParseExact(s, "ddMMyy", Nothing)
@@ -533,9 +534,12 @@ Public Class SVOPro
         If Not Session("SprVOPro_ID") = Nothing Then
             '//передача введенной первички в банк
 
+            ErrTxt.Text = ""
             ProjectToBank()
+            Dim ErrToBank As String = ErrTxt.Text
             GetListSVO()
             GetDetailSVO()
+            If ErrToBank <> "" Then ErrTxt.Text = ErrToBank & ErrTxt.Text : ErrTxt.CssClass = "TextRed"
         End If
     End Sub
 

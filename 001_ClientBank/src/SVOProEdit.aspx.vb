@@ -391,7 +391,7 @@ Public Class SVOProEdit
 
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, Session("SprVOPro_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         ' The key is NPP_SAVE, not the NPP text box, which may hold a new number that has not been
         ' saved yet.
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, CType(NPP_SAVE.Value.Trim, Object).ToString))
@@ -587,7 +587,7 @@ Public Class SVOProEdit
                     End If
                     ErrTxt.CssClass = "TextB"
                     ' NPP_SAVE, SPR_ID_PROJECT_SAVE and Session("SprVOPro_ID") must all be set
-                    ' before GetSpr, because GetSpr reads the session id and NPP_SAVE to find the
+                    ' before GetSpr, because GetSpr reads SPR_ID_PROJECT_SAVE and NPP_SAVE to find the
                     ' row it reloads. In the reverse order it would look up the old or empty key.
                     NPP_SAVE.Value = NPP.Text.ToString
                     ' Read every output parameter before GetSpr runs. GetSpr replaces the shared
@@ -627,7 +627,7 @@ Public Class SVOProEdit
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
         ' The draft id comes from the session here, whereas InsertSpr takes it from the hidden
         ' field. After a successful insert both hold the same value.
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, Session("SprVOPro_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, NPP.Text.ToString))
         ' NPP_ORIGINAL is the line number as last loaded. It lets the user renumber a line: @NPP
         ' carries the new number and @NPP_ORIGINAL identifies the row being changed.
@@ -722,7 +722,7 @@ Public Class SVOProEdit
 
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, Session("SprVOPro_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         ' Deletes by the line number as last loaded, not by the possibly edited text in NPP.
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, CType(NPP_SAVE.Value.Trim, Object).ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RC", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), "RC", System.Data.DataRowVersion.Current, Nothing))

@@ -38,12 +38,18 @@ Public Class VBKDetail
 
         Session("ActPage") = "VBKDetail.aspx"
 
-        GetDetailVBK()
+        ' Without a chosen passport the page points to PS.aspx, as VBK.aspx does.
+        If Session("PS_ID") Is Nothing Then
+            ErrTxt.Text = "Необходимо выбрать Паспорт сделки! &nbsp;&nbsp;&nbsp;<i><a href='PS.aspx'><u>Перейти к списку ПС</u></a></i>"
+            ErrTxt.CssClass = "TextRedN"
+        Else
+            GetDetailVBK()
+        End If
     End Sub
 
     Private Sub GetDetailVBK()
 
-        ' This conversion sits outside the Try below, so its errors never reach ErrTxt.
+        ' This conversion sits outside the Try below; Page_Load calls this only with a passport chosen.
         Dim ID_PS As Integer = CInt(Session("PS_ID").ToString)
 
         conn_str = System.Configuration.ConfigurationSettings.AppSettings("DBconn")

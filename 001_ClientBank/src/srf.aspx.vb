@@ -194,7 +194,7 @@ Public Class SRF
                 If dtVD.Rows.Count <= 0 Then
                     ErrTxt.Text = ErrTxt.Text & "По текущей справке данных не найдено!"
                     ErrTxt.CssClass = "TextRedN"
-                    grdPS.Visible = False
+                    grdPS.Visible = False : DDListSPD.Enabled = True : HLDetailSPD.Enabled = False
                     Session("SprRF_ID") = Nothing
                 Else
                     ' Assigns rather than appends, so earlier messages in ErrTxt are replaced on
@@ -265,7 +265,7 @@ Public Class SRF
     ''' </summary>
     Public Function CheckDate(ByVal txt As Object) As Boolean
         Dim dDate As Date
-        Dim str As String = CStr(txt.text)
+        Dim str As String = Trim(CStr(txt.text))
 
         Try
             dDate = Date.ParseExact(str, "ddMMyy", Nothing)
