@@ -229,6 +229,32 @@ Public Class AdminTests
     End Sub
 
     <Fact>
+    Public Sub A_new_or_changed_password_is_saved_only_when_its_confirmation_matches()
+        Dim w = WebUser(1)
+        Dim main = SignIn(admin, "pw" & bank)
+        Dim name = "n" & Db.NewId()
+        OnCard(main, "BtnINS", Sub(f)
+                                   FillAndSave(f, "ЗАО Бета " & bank, name, "pw1", "01.01.2024", "31.12.2030", False)
+                                   Dialogs.Ctl(Of TextBox)(f, "TBConfirm").Text = "pw2"
+                                   Dialogs.Ctl(Of Button)(f, "BtnSave").PerformClick()
+                               End Sub)
+        Assert.Equal("", Stored(name, "W3_ID"))
+        SelectUser(w)
+        OnCard(main, "BtnEDIT", Sub(f)
+                                    Dim pass = Dialogs.Ctl(Of TextBox)(f, "TBPass")
+                                    pass.Focus()
+                                    pass.Text = "new"
+                                    Dialogs.Ctl(Of TextBox)(f, "TBD_beg").Focus()
+                                    Dialogs.Ctl(Of Button)(f, "BtnSave").PerformClick()
+                                    Dialogs.Ctl(Of TextBox)(f, "TBConfirm").Text = "new"
+                                    Dialogs.Ctl(Of Button)(f, "BtnSave").PerformClick()
+                                End Sub)
+        Assert.Equal(2, d.Messages.Where(Function(m) m = "Неверное подтверждение пароля пользователя.").Count())
+        Assert.Equal("Изменения сохранены.", d.Messages.Last().Trim())
+        Assert.Equal("new", Stored(w, "W3_USER_PW"))
+    End Sub
+
+    <Fact>
     Public Sub Editing_to_a_taken_name_gives_the_RC_20_message()
         Dim w1 = WebUser(1), w2 = WebUser(2)
         Dim main = SignIn(admin, "pw" & bank)

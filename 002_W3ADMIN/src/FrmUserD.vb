@@ -93,7 +93,7 @@ Public Class FrmUserD
                 NewPassword = True
             Case "EDIT"
 
-                If Trim(FrmMain.FGRID.Item(FrmMain.FGRID.CurrentRowIndex, 7)) = Trim(TBPass.Text) Then
+                If Trim(FrmMain.FGRID.Item(FrmMain.FGRID.CurrentRowIndex, 7) & "") = Trim(TBPass.Text) Then
                     TBConfirm.Enabled = False
                     TBD_beg.Focus()
                 Else
@@ -131,6 +131,10 @@ Public Class FrmUserD
                 End If
                 If Len(Trim(TBConfirm.Text)) = 0 Then
                     MsgBox("Не введено подтверждение пароля пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
+                    bCheck = False
+                    TBConfirm.Focus()
+                ElseIf Trim(TBConfirm.Text) <> Trim(TBPass.Text) Then
+                    MsgBox("Неверное подтверждение пароля пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
                     bCheck = False
                     TBConfirm.Focus()
                 End If
@@ -187,6 +191,12 @@ Public Class FrmUserD
                     MsgBox("Не введен пароль пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
                     bCheck = False
                     TBPass.Focus()
+                End If
+                ' The confirmation box is enabled when the password was changed (TBPass_LostFocus).
+                If TBConfirm.Enabled AndAlso Trim(TBConfirm.Text) <> Trim(TBPass.Text) Then
+                    MsgBox("Неверное подтверждение пароля пользователя.", MsgBoxStyle.Exclamation, "Проверка введенной информации.")
+                    bCheck = False
+                    TBConfirm.Focus()
                 End If
 
                 If Len(Trim(TBD_beg.Text)) = 0 Then

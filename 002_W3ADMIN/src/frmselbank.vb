@@ -122,14 +122,14 @@ Public Class frmselbank
 				"Стартуйте приложение ""Настройка программных средств"" и заполните учетную информацию для Банка / Филиала Банка", _
 				MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information + MsgBoxStyle.OKOnly, Me.Text)
 			' With no rows there is nothing to pick, so the form closes right after the message.
-			Me.Dispose()
+			Me.Close()
 		End If
 
 		' With exactly one row, that row is taken without asking and the form closes without the
 		' user seeing it.
 		If lngBANKSCount = 1 Then
 			Call SelectBank()
-			Me.Dispose()
+			Me.Close()
 		End If
 
 		If lngBANKSCount > 0 Then
@@ -215,7 +215,7 @@ Public Class frmselbank
             gKEY_PRG = Trim(CStr(grdBANKS.Item(grdBANKS.CurrentRowIndex, 9)))
         End If
 
-        Me.Dispose()
+        Me.Close()
 
 	End Sub
 

@@ -122,12 +122,12 @@ Public Class frmselbank
             gBANK_ID = 0
             Beep()
             MsgBox("Отсутствует учетная информация для Банка / Филиала Банка" & vbCrLf & "Стартуйте приложение ""Настройка программных средств"" и заполните учетную информацию для Банка / Филиала Банка", MsgBoxStyle.Information Or MsgBoxStyle.OKOnly, Me.Text)
-            Me.Dispose()
+            Me.Close()
         End If
         ' A single bank is taken without asking the user.
         If lngBANKSCount = 1 Then
             SelectBank()
-            Me.Dispose()
+            Me.Close()
         End If
         ' Puts the cursor on the previously chosen bank, if it is still listed.
         If lngBANKSCount > 0 Then
@@ -199,7 +199,7 @@ Public Class frmselbank
         Else
             gKEY_PRG = Trim(grdBANKS.Item(grdBANKS.CurrentRowIndex, 9))
         End If
-        Me.Dispose()
+        Me.Close()
     End Sub
     Private Sub grdBANKS_Navigate(ByVal sender As Object, ByVal ne As System.Windows.Forms.NavigateEventArgs) Handles grdBANKS.Navigate
 
