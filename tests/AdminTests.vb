@@ -149,6 +149,19 @@ Public Class AdminTests
     End Function
 
     <Fact>
+    Public Sub A_last_user_name_that_cannot_be_written_keeps_the_sign_in_form_shown()
+        Directory.CreateDirectory(Path.Combine(windir, "SOLTENOR.INI"))
+        Dim p As New FrmPassword()
+        p.Show()
+        Dialogs.Ctl(Of TextBox)(p, "tbUserName").Text = admin
+        Dialogs.Ctl(Of TextBox)(p, "tbUserPassword").Text = "pw" & bank
+        Dialogs.Ctl(Of Button)(p, "btnGo").PerformClick()
+        Assert.NotNull(d.Message("Ошибка записи информации в файл"))
+        Assert.True(p.Visible)
+        Assert.Empty(Application.OpenForms.OfType(Of FrmMain)())
+    End Sub
+
+    <Fact>
     Public Sub A_USER_is_refused()
         Dim user = "usr" & bank
         Db.Sql("INSERT INTO USERS (USER_NAME, USER_PW, ROLE, BANK_ID) VALUES ('" & user & "', 'pw', 'USER', " & bank & ");")

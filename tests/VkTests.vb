@@ -220,6 +220,32 @@ Public Class VkTests
         Assert.Equal(2, FrmSPR_RUB.FCombobox.Items.Count)
     End Sub
 
+    <Fact>
+    Public Sub A_draft_without_lines_opens_its_list_with_the_commands_off()
+        Db.Sql(String.Format("INSERT INTO W3_SPR_VAL_OPR_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) VALUES ({0}, 1, 'F', NOW());" &
+            "INSERT INTO W3_SPR_RUB_PROJECT (BANK_ID, RESIDENT_ID, STATUS, D_INSERT) VALUES ({0}, 1, 'F', NOW());" &
+            "INSERT INTO W3_SPR_CONFIRM_PROJECT (BANK_ID, RESIDENT_ID, PS_ID, STATUS, D_INSERT) VALUES ({0}, 1, {1}, 'F', NOW());", bank, ps))
+        Dim main = Desk()
+        For Each item In {main.MnuInfoPayment, main.MnuReceiptCurrency, main.MnuSPR_CONFIRM}
+            item.PerformClick()
+            Application.DoEvents()
+            Assert.False(main.ToolBarAdd.Enabled)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Without_an_open_list_or_a_chosen_client_the_commands_do_nothing()
+        Dim main = Desk()
+        Click(main, main.ToolBarView)
+        Click(main, main.ToolBarEdit)
+        ' a bank without clients: no client chosen, and (as at the program's start) the rouble list not loaded yet
+        gCurID.RESIDENT_ID = 0 : FrmSPR_RUB.FCombobox = Nothing
+        main.MnuReceiptCurrency.PerformClick()
+        Application.DoEvents()
+        Assert.Equal({"Клиент банка не выбран."}, d.Messages)
+        Assert.False(main.ToolBarEdit.Enabled)
+    End Sub
+
     ' ---- accept, reject, the operator's remark ----
 
     <Fact>
@@ -300,6 +326,31 @@ Public Class VkTests
         Assert.Equal("Уточните код", Db.Sql("SELECT PRIM_OPER FROM W3_SPR_VAL_OPR_PROJECT_STR WHERE SPR_ID_PROJECT = " & v))
         Assert.Equal("Нет ГТД", Db.Sql("SELECT PRIM_OPER FROM W3_SPR_CONFIRM_PROJECT_STR WHERE SPR_ID_PROJECT = " & c))
         Assert.Equal("Уточните код", FrmSPR_VAL_OPR.FGrid(0, 13))
+    End Sub
+
+    <Fact>
+    Public Sub The_lists_context_menu_opens_the_drafts_detail_dialog()
+        Draft("VAL_OPR", "F") : Draft("RUB", "F")
+        Dim main = Desk()
+        Dim shown As New List(Of String)
+        d.OnShown(Of FrmSPR_VAL_OPRD)(Sub(f)
+                                          shown.Add(f.GetType().Name)
+                                          f.Close()
+                                      End Sub)
+        d.OnShown(Of FrmSPR_RUBD)(Sub(f)
+                                      shown.Add(f.GetType().Name)
+                                      f.Close()
+                                  End Sub)
+        main.MnuInfoPayment.PerformClick()
+        Dim vo = main.MdiChildren.OfType(Of FrmSPR_VAL_OPR)().Single()
+        vo.MnuAdd.PerformClick()
+        vo.MnuDel.PerformClick()
+        main.MnuReceiptCurrency.PerformClick()
+        Dim rub = main.MdiChildren.OfType(Of FrmSPR_RUB)().Single()
+        rub.MnuAdd.PerformClick()
+        rub.MnuDel.PerformClick()
+        Assert.Equal({"FrmSPR_VAL_OPRD", "FrmSPR_VAL_OPRD", "FrmSPR_RUBD", "FrmSPR_RUBD"}, shown)
+        Assert.Same(vo.GridSPR_VAL_OPR, FrmSPR_VAL_OPR.FGrid)
     End Sub
 
     <Fact>

@@ -84,8 +84,8 @@ Public Class FrmPassword
         ' again.
         gBCCASINIFileName = INIFILES.WindowsDirectory() & "\SOLTENOR.INI"
 
-        ' A failed write shows the message and returns before AppMain, so sign-in does not
-        ' proceed.
+        ' A failed write shows the message and the form again, and returns before AppMain, so
+        ' sign-in does not proceed.
         On Error GoTo ErrHand
         Call INIFILES.SetPrivateIni(gAppName, "LastUserName", Trim(gAppUserName), gBCCASINIFileName)
 
@@ -99,6 +99,7 @@ Public Class FrmPassword
 ErrHand:
         Beep()
         MsgBox("Ошибка записи информации в файл " & vbCrLf & gBCCASINIFileName & vbCrLf & Err.Description, MsgBoxStyle.Exclamation, "Сообщение об ошибке")
+        Me.Show()
         Exit Sub
 
     End Sub

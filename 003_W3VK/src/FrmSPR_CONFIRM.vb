@@ -60,11 +60,12 @@ Public Class FrmSPR_CONFIRM
 
             da.Fill(DS_CONFIRM, "SPR_COMBO")
             SPR_CONFIRM_Count = DS_CONFIRM.Tables(0).Rows.Count
-            ' With no drafts, the grid is unbound and Load_Grid is skipped, so the labels and
-            ' toolbar keep their previous values.
+            ' With no drafts, the grid is unbound, and Load_Grid (the list is empty now) blanks the
+            ' labels and switches the toolbar off.
             If SPR_CONFIRM_Count = 0 Then
                 FGrid.DataMember = Nothing
                 FGrid.DataSource = Nothing
+                Load_Grid()
                 Exit Sub
             End If
 
@@ -357,7 +358,8 @@ Public Class FrmSPR_CONFIRM
 
         FrmMain.FToolBarFiltr.Enabled = True
         FrmMain.FToolBarRefresh.Enabled = True
-        If FCombobox.Items.Count > 0 Then
+        ' A draft without lines leaves the grid with no row to read.
+        If FCombobox.Items.Count > 0 AndAlso SPR_CONFIRM_GridCount > 0 Then
             ' Column 12 is read as the translated STATUS text. Only drafts with code F or S
             ' (first-time or repeat) enable add, edit and delete.
             If UCase(Trim(FGrid.Item(FGrid.CurrentRowIndex, 12))) = "ПЕРВИЧНЫЙ" Or UCase(Trim(FGrid.Item(FGrid.CurrentRowIndex, 12))) = "ПОВТОРНЫЙ" Then

@@ -299,7 +299,9 @@ Partial Public Class FrmSPR_RUB
         FrmMain.FToolBarFiltr.Enabled = True
         FrmMain.FToolBarRefresh.Enabled = True
 
-        If FCombobox.Items.Count > 0 Then
+        ' Without a client chosen, Load left the shared references unset; a draft without lines
+        ' leaves the grid with no row to read.
+        If FCombobox IsNot Nothing AndAlso FCombobox.Items.Count > 0 AndAlso SPR_RUB_GridCount > 0 Then
             ' Compares against the translated text, so this relies on Load_Grid having run and on
             ' grid column 10 being the status column.
             If (UCase(Trim(FGrid.Item(FGrid.CurrentRowIndex, 10))) = "ПЕРВИЧНЫЙ") Or _
@@ -365,7 +367,7 @@ Partial Public Class FrmSPR_RUB
     Private Sub MnuAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuAdd.Click
         ' RUB_DEL is set before the dialog opens: 0 here, -1 for delete.
         RUB_DEL = 0
-        Dim V As New FrmSPR_RUB
+        Dim V As New FrmSPR_RUBD
         V.ShowDialog()
     End Sub
 
@@ -380,7 +382,7 @@ Partial Public Class FrmSPR_RUB
 
     Private Sub MnuDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDel.Click
         RUB_DEL = -1
-        Dim V As New FrmSPR_RUB
+        Dim V As New FrmSPR_RUBD
         V.ShowDialog()
     End Sub
 

@@ -291,7 +291,8 @@ Public Class FrmSPR_VAL_OPR
         ' Filter and refresh are always available while this form is active.
         FrmMain.FToolBarFiltr.Enabled = True
         FrmMain.FToolBarRefresh.Enabled = True
-        If FCombobox.Items.Count > 0 Then
+        ' A draft without lines leaves the grid with no row to read.
+        If FCombobox.Items.Count > 0 AndAlso SPR_VAL_OPR_GridCount > 0 Then
             ' Column 15 is taken to be the STATUS column. The index counts only the styled
             ' columns, in the order the procedure returns them, so a change in that order
             ' moves it. The text is compared after Load_Grid has turned the codes into Russian
@@ -354,7 +355,7 @@ Public Class FrmSPR_VAL_OPR
         ' The flag is set before the dialog is created, so the new instance can already read
         ' it. 0 means add mode and -1 means delete mode.
         SPR_VAL_OPRDel = 0
-        Dim frmSPR_VAL_OPRAdd As New FrmSPR_VAL_OPR
+        Dim frmSPR_VAL_OPRAdd As New FrmSPR_VAL_OPRD
         frmSPR_VAL_OPRAdd.ShowDialog()
 
     End Sub
@@ -370,9 +371,9 @@ Public Class FrmSPR_VAL_OPR
     End Sub
 
     Private Sub MnuDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDel.Click
-        ' The same form class opens again here, this time with the delete flag set.
+        ' The same detail dialog opens here, this time with the delete flag set.
         SPR_VAL_OPRDel = -1
-        Dim frmSPR_VAL_OPRDel As New FrmSPR_VAL_OPR
+        Dim frmSPR_VAL_OPRDel As New FrmSPR_VAL_OPRD
         frmSPR_VAL_OPRDel.ShowDialog()
 
     End Sub

@@ -862,7 +862,7 @@ CheckDemoLabel:
       ' because CInt of an empty string throws.
       Try
          intResultCastType = CInt(strPasteString)
-         If intResultCastType > Today.Year Then
+         If intResultCastType > Today.Year Mod 100 Then
             blnFlagResults = False
             Message = "Некорректное значение года в номере Паспорта сделки."
             Return blnFlagResults

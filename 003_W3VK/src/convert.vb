@@ -25,12 +25,12 @@ Module convert
     Public Function FmtOKURS(ByVal OKURS As Decimal) As String
         Dim cString As String
         ' The cast keeps four decimal places and at most six digits before the point.
-        cString = "CONVERT(decimal(10,4)," & OKURS & ")"
+        cString = "CONVERT(decimal(10,4)," & OKURS.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
         FmtOKURS = cString
     End Function
     '------------------------------------------------------------------------------
     Public Function FmtOKURSToString(ByVal OKURS As String) As String
-        FmtOKURSToString = Str(Format(OKURS, "######.###0"))
+        FmtOKURSToString = Format(CDec(OKURS), "######.###0")
     End Function
 
     '------------------------------------------------------------------------------

@@ -110,12 +110,12 @@ Public Class FrmMain
     Public Sub ToolBar2_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar2.ButtonClick
 
         ' ImageIndex here: 0 accept, 1 edit, 2 reject, 3 refresh, 6 find, 7 exit, 8 the filter
-        ' drop-down, whose menu items do the work. Cases 0, 1, 2 and 4 read ActiveMdiChild.Tag, so
-        ' they need an open child window.
+        ' drop-down, whose menu items do the work. Cases 0, 1, 2 and 4 read ActiveMdiChild.Tag, and
+        ' do nothing without an open child window.
         Select Case e.Button.ImageIndex
             Case 0
                 ' The child's Tag must hold its class name exactly as written here.
-                Select Case ActiveMdiChild.Tag
+                Select Case ActiveMdiChild?.Tag
                     Case "FrmSPR_VAL_OPR"
                         ' The flag is 0 before accepting and -1 before rejecting. It is set before
                         ' the call so it is in place when that runs.
@@ -131,7 +131,7 @@ Public Class FrmMain
                 End Select
 
             Case 1
-                Select Case ActiveMdiChild.Tag
+                Select Case ActiveMdiChild?.Tag
                     Case "FrmSPR_VAL_OPR"
                         SPR_VAL_OPRDel = 0
                         SPRAdd = 0
@@ -153,7 +153,7 @@ Public Class FrmMain
                         frmRub.ShowDialog()
                 End Select
             Case 2
-                Dim strActiveMdiChild As String = Trim(ActiveMdiChild.Tag)
+                Dim strActiveMdiChild As String = Trim(ActiveMdiChild?.Tag)
                 Select Case strActiveMdiChild
                     Case "FrmSPR_VAL_OPR"
 
@@ -175,7 +175,7 @@ Public Class FrmMain
                 Call ChangeResidentFromComboBox(gCurID.RESIDENT_ID)
 
             Case 4
-                Dim strActiveMdiChild As String = Trim(ActiveMdiChild.Tag)
+                Dim strActiveMdiChild As String = Trim(ActiveMdiChild?.Tag)
             Case 5
 
             Case 6
