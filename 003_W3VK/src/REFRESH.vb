@@ -76,7 +76,7 @@ Module REFRESH
                 ' Growing to I + 1 keeps one spare slot past the last ID, so after the loop UBound
                 ' equals the row count. Example: three rows end with aRESIDENT_ID(0 To 3), with
                 ' IDs in 0 to 2. ChangeResidentInComboBox relies on this when it scans 0 To UBound
-                ' - 1. Zero rows leave the array with its spare slot alone, as the empty combobox.
+                ' - 1. Zero rows leave only the spare slot (ReDim above), like the empty combobox.
                 ReDim Preserve aRESIDENT_ID(I + 1)
 
                 aRESIDENT_ID(I) = DS_Residents.Tables(0).Rows(I).Item("RESIDENT_ID")
