@@ -402,10 +402,10 @@ Public Class SPD
     ''' that GetListSPD parses. The argument is late-bound and must expose a text property.
     ''' </summary>
     Function CheckDate(ByVal txt As Object) As Boolean
-        Dim dt As String = Trim(txt.text)     'Получаем значение заданного элемента
+        Dim stxt As String = Trim(txt.text)     'Получаем значение заданного элемента
         Try
             Dim d As DateTime
-            d = Date.ParseExact(dt, "ddMMyy", Nothing)
+            d = Date.ParseExact(stxt, "ddMMyy", Nothing)
             CheckDate = True
         Catch ex As Exception
             CheckDate = False

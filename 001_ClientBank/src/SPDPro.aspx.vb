@@ -186,7 +186,7 @@ Public Class SPDPro
         cmd1.Connection = con1
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
-        cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, CType(Session("PS_ID").ToString, String)))
+        cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, Session("PS_ID").ToString))
 
         Dim dt As Date
         If Not Session("FltSPDProDataS").ToString = "" Then
@@ -202,10 +202,10 @@ Public Class SPDPro
             cmd1.Parameters.Add(New SqlParameter("@D_INSERT_END", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "D_INSERT_END", DataRowVersion.Current, dt))
         End If
         If Not Session("FltSPDProStatus").trim.ToString = "" Then
-            cmd1.Parameters.Add(New SqlParameter("@STATUS", SqlDbType.Char, 2, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "STATUS", DataRowVersion.Current, CType(Session("FltSPDProStatus").ToString, String)))
+            cmd1.Parameters.Add(New SqlParameter("@STATUS", SqlDbType.Char, 2, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "STATUS", DataRowVersion.Current, Session("FltSPDProStatus").ToString))
         End If
         ' Size 4 fits "DESC". SaveFltSPD only ever stores "ASC" or "DESC".
-        cmd1.Parameters.Add(New SqlParameter("@SORT_DIRECTION", SqlDbType.Char, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SORT_DIRECTION", DataRowVersion.Current, CType(Session("FltSPDProSortDir").ToString, String)))
+        cmd1.Parameters.Add(New SqlParameter("@SORT_DIRECTION", SqlDbType.Char, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SORT_DIRECTION", DataRowVersion.Current, Session("FltSPDProSortDir").ToString))
 
         myAdapter_cl = New SqlDataAdapter(cmd1)
         mytable_cl = New DataTable
@@ -262,8 +262,8 @@ Public Class SPDPro
             cmd1.Connection = con1
             cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
             cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
-            cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, CType(Session("PS_ID").ToString, String)))
-            cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, CType(DDListSPD.SelectedValue.Trim.ToString, String)))
+            cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, Session("PS_ID").ToString))
+            cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, DDListSPD.SelectedValue.Trim.ToString))
             myAdapter_cl = New SqlDataAdapter(cmd1)
             mytable_cl = New DataTable
             Try
@@ -402,8 +402,8 @@ Public Class SPDPro
             cmd1.Connection = con1
             cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString)) 'Код банка-респондента
             cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString)) 'Код резидента
-            cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, CType(Session("PS_ID").ToString, String))) ' Код паспорта сделки
-            cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, CType(Session("SprPDPro_ID").ToString, String))) ' Код проекта справки на заданном ПС
+            cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, Session("PS_ID").ToString)) ' Код паспорта сделки
+            cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, Session("SprPDPro_ID").ToString)) ' Код проекта справки на заданном ПС
             cmd1.Parameters.Add(New SqlParameter("@RC", SqlDbType.Int, 4, ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), "RC", DataRowVersion.Current, Nothing)) ' - возвращаемый параметр, если = 0 - проект был удалён в БД
             Try
                 con1.Open()
@@ -454,8 +454,8 @@ Public Class SPDPro
         cmd1.Connection = con1
         cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString)) 'Код банка-респондента
         cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString)) 'Код резидента
-        cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, CType(Session("PS_ID").ToString, String))) ' Код паспорта сделки
-        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, CType(Session("SprPDPro_ID").ToString, String))) ' Код проекта справки на заданном ПС
+        cmd1.Parameters.Add(New SqlParameter("@PS_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "PS_ID", DataRowVersion.Current, Session("PS_ID").ToString)) ' Код паспорта сделки
+        cmd1.Parameters.Add(New SqlParameter("@SPR_ID_PROJECT", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", DataRowVersion.Current, Session("SprPDPro_ID").ToString)) ' Код проекта справки на заданном ПС
         Try
             con1.Open()
             cmd1.ExecuteNonQuery()
@@ -502,7 +502,7 @@ Public Class SPDPro
     ''' through its text property.
     ''' </summary>
     Public Function CheckDate(ByVal txt As Object) As Boolean
-        Dim s As String = Trim(CType(txt.text, String))
+        Dim s As String = Trim(txt.text)
         Try
             Dim dt As Date = Date.ParseExact(s, "ddMMyy", Nothing)
             Return True

@@ -456,9 +456,7 @@ Public Class SPDProEdit
         ' The amount was already checked by CheckDecimal under the same culture, so this
         ' conversion reads it the same way.
         If SumD.Text.Trim().ToString() <> "" Then
-            Dim d As String = SumD.Text.Trim
-            Dim s As Decimal = Convert.ToDecimal(d)
-            cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, s))
+            cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, Convert.ToDecimal(SumD.Text.Trim)))
         Else
             cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, DBNull.Value))
         End If
@@ -471,9 +469,7 @@ Public Class SPDProEdit
         End If
 
         If SumK.Text.Trim().ToString() <> "" Then
-            Dim d As String = SumK.Text.Trim
-            Dim s As Decimal = Convert.ToDecimal(d)
-            cmd1.Parameters.Add(New SqlParameter("@SUMK", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMK", DataRowVersion.Current, s))
+            cmd1.Parameters.Add(New SqlParameter("@SUMK", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMK", DataRowVersion.Current, Convert.ToDecimal(SumK.Text.Trim)))
         End If
         ' Only "*" is ever sent for KOR. An unchecked box sends no parameter. When loading, any
         ' non-null KOR counts as checked.
@@ -596,9 +592,7 @@ Public Class SPDProEdit
         End If
         cmd1.Parameters.Add(New SqlParameter("@N_GTD", SqlDbType.VarChar, 100, ParameterDirection.Input, True, 0, 0, "N_GTD", DataRowVersion.Current, NGTD.Text.Trim.ToString()))
         If SumD.Text.Trim().ToString() <> "" Then
-            Dim d As String = SumD.Text.Trim
-            Dim s As Decimal = Convert.ToDecimal(d)
-            cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, s))
+            cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, Convert.ToDecimal(SumD.Text.Trim)))
         Else
             cmd1.Parameters.Add(New SqlParameter("@SUMP", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMP", DataRowVersion.Current, DBNull.Value))
         End If
@@ -609,9 +603,7 @@ Public Class SPDProEdit
         End If
 
         If SumK.Text.Trim().ToString() <> "" Then
-            Dim d As String = SumK.Text.Trim
-            Dim s As Decimal = Convert.ToDecimal(d)
-            cmd1.Parameters.Add(New SqlParameter("@SUMK", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMK", DataRowVersion.Current, s))
+            cmd1.Parameters.Add(New SqlParameter("@SUMK", SqlDbType.Decimal, 16, ParameterDirection.Input, True, 0, 0, "SUMK", DataRowVersion.Current, Convert.ToDecimal(SumK.Text.Trim)))
         End If
 
         If PrizKor.Checked = True Then
@@ -981,16 +973,16 @@ Public Class SPDProEdit
     ''' a space.
     ''' </summary>
     Public Function CheckDecimal(ByVal txt) As Boolean
-        Dim somedate As String = txt.text
-        Dim DateChk As Boolean
-        Dim say As Decimal
+        Dim s As String = txt.text
+        Dim NumChk As Boolean
+        Dim d_num As Decimal
         Try
-            say = Convert.ToDecimal(somedate)
-            DateChk = True
+            d_num = Convert.ToDecimal(s)
+            NumChk = True
         Catch MyEx As Exception
-            DateChk = False
+            NumChk = False
         End Try
-        Return DateChk
+        Return NumChk
     End Function
 #End Region
 
@@ -1000,16 +992,16 @@ Public Class SPDProEdit
     ''' Values beyond Int32 fail too.
     ''' </summary>
     Public Function CheckInteger(ByVal txt) As Boolean
-        Dim somedate As String = txt.text
-        Dim DateChk As Boolean
-        Dim say As Integer
+        Dim s As String = txt.text
+        Dim NumChk As Boolean
+        Dim d_num As Integer
         Try
-            say = Convert.ToInt32(somedate)
-            DateChk = True
+            d_num = Convert.ToInt32(s)
+            NumChk = True
         Catch MyEx As Exception
-            DateChk = False
+            NumChk = False
         End Try
-        Return DateChk
+        Return NumChk
     End Function
 #End Region
 

@@ -183,7 +183,7 @@ Public Class SRFPro
                                                 DataRowVersion.Current, _
                                                 Session("FltSRFProStatus").ToString))
         End If
-        ' The size of 4 fits the two values SaveFltSPD stores: "ASC" and "DESC", which is exactly
+        ' The size of 4 fits the two values SaveFltSRF stores: "ASC" and "DESC", which is exactly
         ' four characters.
         cmd1.Parameters.Add(New SqlParameter("@SORT_DIRECTION", SqlDbType.Char, 4, _
                                             ParameterDirection.Input, True, _
@@ -608,7 +608,7 @@ Public Class SRFPro
     ''' <summary>
     ''' Stores trimmed filter values. BtnClick calls this only after both dates pass CheckDate.
     ''' </summary>
-    Private Sub SaveFltSPD()
+    Private Sub SaveFltSRF()
 
         Session("FltSRFProDataS") = DataS.Text.Trim.ToString
         Session("FltSRFProDataPo") = DataPo.Text.Trim.ToString
@@ -657,7 +657,7 @@ Public Class SRFPro
 
         ' On a date error the previous filter stays in the session and the list is not reloaded.
         If ErrFlt.Text.Trim.ToString = "" Then
-            SaveFltSPD()
+            SaveFltSRF()
             FltPrArm = IsFiltr()
             grdPS.CurrentPageIndex = 0
             GetListSRF()

@@ -253,11 +253,11 @@ Public Class SVO
     ''' any text that does not parse.
     ''' </summary>
     Public Function CheckDate(ByVal txt) As Boolean
-        Dim Str1 As String
+        Dim stxt As String
         Dim CheckDV As Date
-        Str1 = Trim(txt.text)
+        stxt = Trim(txt.text)
         Try
-            CheckDV = DateTime.ParseExact(Str1, "ddMMyy", Nothing)
+            CheckDV = DateTime.ParseExact(stxt, "ddMMyy", Nothing)
             CheckDate = True
         Catch ex As Exception
             CheckDate = False

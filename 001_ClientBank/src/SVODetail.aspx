@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Detail_SVO.aspx.vb" Inherits="ClientBank.SVODetail" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="SVODetail.aspx.vb" Inherits="ClientBank.SVODetail" %>
 <!DOCTYPE HTML PUBLIC "-//W3C//DTD HTML 4.0 Transitional//EN">
 <html>
 <head>

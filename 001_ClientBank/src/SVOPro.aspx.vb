@@ -91,7 +91,7 @@ Public Class SVOPro
 
 
             ' These filter keys must already be in session; ToString on a missing key throws. They
-            ' hold the last values saved by SaveFltSPD.
+            ' hold the last values saved by SaveFltSVO.
             DataS.Text = Session("FltSVOProDataS").ToString()
             DataPo.Text = Session("FltSVOProDataPo").ToString()
 
@@ -129,15 +129,15 @@ Public Class SVOPro
         '// Новый параметр, касающийся  фильтра (период представления)
         If Session("FltSVOProDataS").ToString <> "" Then
             '//текущая настройка фильра
-            Dim fff As Date = Date.ParseExact(Session("FltSVOProDataS").ToString(), "ddMMyy", Nothing)
+            Dim dDate As Date = Date.ParseExact(Session("FltSVOProDataS").ToString(), "ddMMyy", Nothing)
             ' Each date bound is sent only when set. An empty field leaves that end of the period
             ' to the procedure's own default.
-            cmd1.Parameters.Add(New SqlClient.SqlParameter("@D_INSERT_BEG", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, 0, 0, "D_INSERT_BEG", DataRowVersion.Current, fff))
+            cmd1.Parameters.Add(New SqlClient.SqlParameter("@D_INSERT_BEG", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, 0, 0, "D_INSERT_BEG", DataRowVersion.Current, dDate))
         End If
 
         If Session("FltSVOProDataPo").ToString <> "" Then
-            Dim fff As Date = Date.ParseExact(Session("FltSVOProDataPo").ToString(), "ddMMyy", Nothing)
-            cmd1.Parameters.Add(New SqlClient.SqlParameter("@D_INSERT_END", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, 0, 0, "D_INSERT_END", DataRowVersion.Current, fff))
+            Dim dDate As Date = Date.ParseExact(Session("FltSVOProDataPo").ToString(), "ddMMyy", Nothing)
+            cmd1.Parameters.Add(New SqlClient.SqlParameter("@D_INSERT_END", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, 0, 0, "D_INSERT_END", DataRowVersion.Current, dDate))
         End If
         If Session("FltSVOProStatus").trim.ToString <> "" Then
             cmd1.Parameters.Add(New SqlClient.SqlParameter("@STATUS", SqlDbType.Char, 2, ParameterDirection.Input, True, 0, 0, "STATUS", DataRowVersion.Current, Session("FltSVOProStatus").ToString))
@@ -242,52 +242,52 @@ Public Class SVOPro
                     tblStatusPro.Visible = True
                     Session("SprVOPro_ID") = DDListSPD.SelectedValue.ToString()
 
-                    Dim sss As String
+                    Dim stat As String
                     ' This is the fallback for a STATUS outside WF, WS, F, S, N, A. In that case
                     ' the buttons keep whatever visibility they had from the previous request.
                     LblStatus.Text = "Ошибка статуса!"
                     LblStatus.CssClass = "TextRed"
                     ' Status, remarks and review fields come from the first row only. Every
                     ' operation row of the draft is read as carrying the same draft-level values.
-                    sss = dt.Rows(0).Item("STATUS").ToString.Trim
+                    stat = dt.Rows(0).Item("STATUS").ToString.Trim
                     ' WF and WS are the only states that show BtEndVvod, so only a draft still in
                     ' work can be sent to the bank.
-                    If sss = "WF" Then
+                    If stat = "WF" Then
                         LblStatus.Text = "В РАБОТЕ (первичный)"
                         LblStatus.CssClass = "TextGray"
                         BtAddSpr.Visible = True
                         BtEndVvod.Visible = True
                         BtDelete.Visible = True
                         tblStatusPro.Attributes.Add("title", "Проект НЕ ДОСТУПЕН операционисту банка")
-                    ElseIf sss = "WS" Then
+                    ElseIf stat = "WS" Then
                         LblStatus.Text = "В РАБОТЕ (повторный)"
                         LblStatus.CssClass = "TextGray"
                         BtAddSpr.Visible = True
                         BtEndVvod.Visible = True
                         BtDelete.Visible = True
                         tblStatusPro.Attributes.Add("title", "Проект НЕ ДОСТУПЕН операционисту банка")
-                    ElseIf sss = "F" Then
+                    ElseIf stat = "F" Then
                         LblStatus.Text = "ПЕРВИЧНЫЙ"
                         LblStatus.CssClass = "TextB"
                         BtAddSpr.Visible = True
                         BtEndVvod.Visible = False
                         BtDelete.Visible = True
                         tblStatusPro.Attributes.Add("title", "Проект доступен операционисту банка")
-                    ElseIf sss = "S" Then
+                    ElseIf stat = "S" Then
                         LblStatus.Text = "ПОВТОРНЫЙ"
                         LblStatus.CssClass = "TextB"
                         BtAddSpr.Visible = True
                         BtEndVvod.Visible = False
                         BtDelete.Visible = True
                         tblStatusPro.Attributes.Add("title", "Проект доступен операционисту банка")
-                    ElseIf sss = "N" Then
+                    ElseIf stat = "N" Then
                         LblStatus.Text = "ОТКЛОНЁН"
                         LblStatus.CssClass = "TextRed"
                         BtAddSpr.Visible = True
                         BtEndVvod.Visible = False
                         BtDelete.Visible = True
                         tblStatusPro.Attributes.Add("title", "Проект был рассмотрен операционистом банка")
-                    ElseIf sss = "A" Then
+                    ElseIf stat = "A" Then
                         LblStatus.Text = "ПРИНЯТ"
                         LblStatus.CssClass = "TextGreen"
                         BtAddSpr.Visible = False
@@ -449,7 +449,7 @@ Public Class SVOPro
     ''' The filter lives in session so it survives a trip to SVOProEdit.aspx and back, where
     ''' Page_Load restores the controls from it.
     ''' </summary>
-    Private Sub SaveFltSPD() '//saves filters
+    Private Sub SaveFltSVO() '//saves filters
         Session("FltSVOProDataS") = DataS.Text.Trim.ToString()
         Session("FltSVOProDataPo") = DataPo.Text.Trim.ToString()
         Session("FltSVOProStatus") = DDStatusPro.SelectedValue.ToString()
@@ -495,7 +495,7 @@ Public Class SVOPro
         ' Filters are saved only when both dates parse as ddMMyy. GetListSVO then parses the saved
         ' values with the same format.
         If ErrFlt.Text.Trim.ToString = "" Then
-            SaveFltSPD()
+            SaveFltSVO()
             Dim IsF As Boolean
             IsF = IsFiltr()
             grdPS.CurrentPageIndex = 0

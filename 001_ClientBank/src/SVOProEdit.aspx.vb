@@ -208,8 +208,8 @@ Public Class SVOProEdit
 
         ' Every procedure call is scoped by the BANK_ID and RESIDENT_ID of the user row kept in
         ' Session("rUser").
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         Dim sdaSchet As SqlDataAdapter = New SqlDataAdapter(cmd1)
         Dim dsSchet As DataTable = New DataTable
 
@@ -297,8 +297,8 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_LIST_PS_SPR_VAL_OPR" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         Dim sdaPS As SqlDataAdapter = New SqlDataAdapter(cmd1)
         Dim dsPS As DataTable = New DataTable
 
@@ -340,8 +340,8 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_SPR_VAL_OPR_PROJECT_GET_NOMER" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
 
         'Если выбрана операция добавления новой справки
         'в хранимую процедуру передается пустое значение SPR_ID_PROJECT
@@ -389,12 +389,12 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_SPR_VAL_OPR_PROJECT_GET_STR" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         ' The key is NPP_SAVE, not the NPP text box, which may hold a new number that has not been
         ' saved yet.
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, CType(NPP_SAVE.Value.Trim, Object).ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, NPP_SAVE.Value.Trim.ToString))
 
         Dim sdaSpr As SqlDataAdapter = New SqlDataAdapter(cmd1)
         Dim dsSpr As DataTable = New DataTable
@@ -426,7 +426,7 @@ Public Class SVOProEdit
             'Заполнение поля проект справки
             LblSprIdPro.Text = dsSpr.Rows(0).Item("NAME_SPR").ToString
             'Заполнение поля Номер п/п
-            NPP.Text = CType(NPP_SAVE.Value.Trim, Object).ToString
+            NPP.Text = NPP_SAVE.Value.Trim.ToString
             'Заполнение поля № уведомления (расчётного документа)
             NUved.Text = dsSpr.Rows(0).Item("N_UVED").ToString
             'Заполнение поля Номер счёта
@@ -443,13 +443,13 @@ Public Class SVOProEdit
             If dsSpr.Rows(0).Item("DIRECTION") Is DBNull.Value Then
                 DDNaprPlat.SelectedIndex = 0
             Else
-                DDNaprPlat.SelectedIndex = DDNaprPlat.Items.IndexOf(DDNaprPlat.Items.FindByValue(CType(dsSpr.Rows(0).Item("DIRECTION").trim, Object).ToString))
+                DDNaprPlat.SelectedIndex = DDNaprPlat.Items.IndexOf(DDNaprPlat.Items.FindByValue(dsSpr.Rows(0).Item("DIRECTION").trim.ToString))
             End If
             'Выбираем Код вида валютной операции
             If dsSpr.Rows(0).Item("KODOP") Is DBNull.Value Then
                 DDKodValOper.SelectedIndex = 0
             Else
-                DDKodValOper.SelectedIndex = DDKodValOper.Items.IndexOf(DDKodValOper.Items.FindByValue(CType(dsSpr.Rows(0).Item("KODOP").trim, Object).ToString))
+                DDKodValOper.SelectedIndex = DDKodValOper.Items.IndexOf(DDKodValOper.Items.FindByValue(dsSpr.Rows(0).Item("KODOP").trim.ToString))
             End If
             'Заполнение поля Валюта платежа
             KodValD.Text = dsSpr.Rows(0).Item("VALP").ToString
@@ -505,11 +505,11 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_SPR_VAL_OPR_PROJECT_INSERT" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         'если режим ADD но не новая справка
         If SPR_ID_PROJECT_SAVE.Value.Trim.ToString <> "" Then
-            cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, CType(SPR_ID_PROJECT_SAVE.Value.Trim, Object).ToString))
+            cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim.ToString))
         End If
         'Передача значений полей формы
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, NPP.Text.ToString))
@@ -623,15 +623,13 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_SPR_VAL_OPR_PROJECT_UPDATE" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
-        ' The draft id comes from the session here, whereas InsertSpr takes it from the hidden
-        ' field. After a successful insert both hold the same value.
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, NPP.Text.ToString))
         ' NPP_ORIGINAL is the line number as last loaded. It lets the user renumber a line: @NPP
         ' carries the new number and @NPP_ORIGINAL identifies the row being changed.
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP_ORIGINAL", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP_ORIGINAL", System.Data.DataRowVersion.Current, CType(NPP_SAVE.Value.Trim, Object).ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP_ORIGINAL", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP_ORIGINAL", System.Data.DataRowVersion.Current, NPP_SAVE.Value.Trim.ToString))
 
         'Передача значений полей формы
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@N_UVED", System.Data.SqlDbType.VarChar, 50, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "N_UVED", System.Data.DataRowVersion.Current, NUved.Text.ToString))
@@ -720,11 +718,11 @@ Public Class SVOProEdit
         cmd1.CommandText = "W3_SPR_VAL_OPR_PROJECT_DELETE_STR" 'Хранимая процедура
         cmd1.Connection = con1
 
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, CType(Session("rUser"), Object).item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@BANK_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", System.Data.DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RESIDENT_ID", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", System.Data.DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@SPR_ID_PROJECT", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID_PROJECT", System.Data.DataRowVersion.Current, SPR_ID_PROJECT_SAVE.Value.Trim().ToString()))
         ' Deletes by the line number as last loaded, not by the possibly edited text in NPP.
-        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, CType(NPP_SAVE.Value.Trim, Object).ToString))
+        cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@NPP", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "NPP", System.Data.DataRowVersion.Current, NPP_SAVE.Value.Trim.ToString))
         cmd1.Parameters.Add(New System.Data.SqlClient.SqlParameter("@RC", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Output, False, CType(0, Byte), CType(0, Byte), "RC", System.Data.DataRowVersion.Current, Nothing))
         'Открываем соединение с БД
         Try
@@ -1093,12 +1091,12 @@ Public Class SVOProEdit
 
     ' Проверка правильности ввода числа с учетом разделителя целой и десятичной части
     Function CheckDecimal(ByVal txt) As Boolean
-        Dim txt_ As String
-        Dim val_ As Decimal
-        txt_ = txt.text
+        Dim s As String
+        Dim d_num As Decimal
+        s = txt.text
         Try
             ' Empty or non-numeric text throws and gives False; callers check the length first.
-            val_ = System.Convert.ToDecimal(txt_)
+            d_num = System.Convert.ToDecimal(s)
             Return True
         Catch exp As Exception
             Return False
@@ -1107,13 +1105,13 @@ Public Class SVOProEdit
 
     ' Проверка, является ли введённая строка целым числом
     Function CheckInteger(ByVal txt) As Boolean
-        Dim txt_ As String
-        Dim val_ As Integer
-        txt_ = txt.text
+        Dim s As String
+        Dim d_num As Integer
+        s = txt.text
         Try
             ' A leading sign is accepted. Text outside the Int32 range, such as 2147483648, throws
             ' and gives False.
-            val_ = System.Convert.ToInt32(txt_)
+            d_num = System.Convert.ToInt32(s)
             Return True
         Catch exp As Exception
             Return False

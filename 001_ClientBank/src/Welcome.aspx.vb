@@ -36,16 +36,16 @@ Public Class Welcome
 
         '''''''''''''''''''''''''''' info of user '''''''''''''''''''''''''''''''
 
-        Name_Org.Text = CType(Session("NAMER").ToString, String)
+        Name_Org.Text = Session("NAMER").ToString
 
-        OGRN_Ogr.Text = CType(Session("rUser").item("OGRN").ToString, String)
+        OGRN_Ogr.Text = Session("rUser").item("OGRN").ToString
 
-        INN_Ogr.Text = CType(Session("rUser").item("INN").ToString, String)
+        INN_Ogr.Text = Session("rUser").item("INN").ToString
 
         ' D_LAST_LOGIN can be DBNull, and then the label keeps its markup default.
         If Not Session("rUser").item("D_LAST_LOGIN") Is DBNull.Value Then
             ' Going through ToString means the date is parsed back with the current culture.
-            Dim DateVar As DateTime = Convert.ToDateTime(CType(Session("rUser").item("D_LAST_LOGIN").ToString, String))
+            Dim DateVar As DateTime = Convert.ToDateTime(Session("rUser").item("D_LAST_LOGIN").ToString)
             ' H gives an unpadded 24-hour hour, so a time shows as 9:07:05 or 21:07:05.
             LastDate.Text = DateVar.ToString("dd.MM.yyyy H:mm:ss")
         End If

@@ -109,7 +109,7 @@ Public Class main
                 Response.Redirect("Welcome.aspx", True)
             Else
                 ' += keeps any database error text that CheckExistUser already put in ErrLogin.
-                ErrLogin.Text += ("" & vbCr & "Ошибка! Неверное имя пользователя или пароль!")
+                ErrLogin.Text += (vbCr & "Ошибка! Неверное имя пользователя или пароль!")
             End If
         End If
     End Sub

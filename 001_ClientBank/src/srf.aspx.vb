@@ -110,8 +110,8 @@ Public Class SRF
         cmd1.CommandType = CommandType.StoredProcedure
         cmd1.CommandText = "W3_LIST_SPR_RUB"
         cmd1.Connection = con1
-        cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.[Int], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
-        cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.[Int], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
+        cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+        cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
         ' An empty filter field leaves its parameter off the call entirely. Dates are six digits
         ' in ddMMyy, so "050324" is 5 March of year 24.
         If Session("FltSRFDataS").ToString() <> "" Then
@@ -125,7 +125,7 @@ Public Class SRF
             cmd1.Parameters.Add(New SqlParameter("@D_PRED_END", SqlDbType.SmallDateTime, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "D_PRED_END", DataRowVersion.Current, dDate))
         End If
         ' Size 4 fits the longer of the two stored values, "ASC" and "DESC".
-        cmd1.Parameters.Add(New SqlParameter("@SORT_DIRECTION", SqlDbType.[Char], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SORT_DIRECTION", DataRowVersion.Current, Session("FltSRFSortDir").ToString()))
+        cmd1.Parameters.Add(New SqlParameter("@SORT_DIRECTION", SqlDbType.Char, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SORT_DIRECTION", DataRowVersion.Current, Session("FltSRFSortDir").ToString()))
 
         dpSPR = New SqlDataAdapter(cmd1)
         dtSPR = New DataTable()
@@ -183,9 +183,9 @@ Public Class SRF
             cmd1.CommandText = "W3_SPR_RUB"
             cmd1.Connection = con1
 
-            cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.[Int], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
-            cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.[Int], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
-            cmd1.Parameters.Add(New SqlParameter("@SPR_ID", SqlDbType.[Int], 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID", DataRowVersion.Current, DDListSPD.SelectedValue.Trim().ToString()))
+            cmd1.Parameters.Add(New SqlParameter("@BANK_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "BANK_ID", DataRowVersion.Current, Session("rUser").item("BANK_ID").ToString))
+            cmd1.Parameters.Add(New SqlParameter("@RESIDENT_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "RESIDENT_ID", DataRowVersion.Current, Session("rUser").item("RESIDENT_ID").ToString))
+            cmd1.Parameters.Add(New SqlParameter("@SPR_ID", SqlDbType.Int, 4, ParameterDirection.Input, True, CType(0, Byte), CType(0, Byte), "SPR_ID", DataRowVersion.Current, DDListSPD.SelectedValue.Trim().ToString()))
 
             dpVD = New SqlDataAdapter(cmd1)
             dtVD = New DataTable()
