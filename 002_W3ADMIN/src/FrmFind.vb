@@ -20,7 +20,7 @@ Public Class FrmFind
 
     Private Sub FindNext(ByVal StartPos As Integer)
         If Len(Trim(tbFindText.Text)) = 0 Then
-            MsgBox("Контекст поиска не указан.", 64, Me.Text)
+            MsgBox("Контекст поиска не указан.", MsgBoxStyle.Information, Me.Text)
             tbFindText.Focus()
         Else
             NextIndex = FindSubStrInCMB(FrmUserD.FBOX, Trim(tbFindText.Text), StartPos)

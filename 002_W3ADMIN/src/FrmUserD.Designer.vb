@@ -85,7 +85,7 @@ Partial Class FrmUserD
         Me.TBConfirm.Location = New System.Drawing.Point(160, 88)
         Me.TBConfirm.MaxLength = 8
         Me.TBConfirm.Name = "TBConfirm"
-        Me.TBConfirm.PasswordChar = Global.Microsoft.VisualBasic.Strings.ChrW(42)
+        Me.TBConfirm.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.TBConfirm.Size = New System.Drawing.Size(288, 20)
         Me.TBConfirm.TabIndex = 14
         Me.TBConfirm.Text = ""
@@ -147,7 +147,7 @@ Partial Class FrmUserD
         Me.TBPass.Location = New System.Drawing.Point(160, 64)
         Me.TBPass.MaxLength = 8
         Me.TBPass.Name = "TBPass"
-        Me.TBPass.PasswordChar = Global.Microsoft.VisualBasic.Strings.ChrW(42)
+        Me.TBPass.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.TBPass.Size = New System.Drawing.Size(288, 20)
         Me.TBPass.TabIndex = 3
         Me.TBPass.Text = ""

@@ -11,8 +11,8 @@ Module W3_ADMIN
 	'Общие переменные
 	Public Const gAppName As String = "W3_ADMIN"
 	''' <summary>
-	''' Holds "EDIT", "DEL" or "INS". UpdateUser, DeleteUser and InsertUser do nothing unless it
-	''' holds their value.
+	''' Holds "EDIT", "DEL", "INS" or "VIEW". UpdateUser, DeleteUser and InsertUser do nothing
+	''' unless it holds their value.
 	''' </summary>
 	Public StateWork As String
 	''' <summary>
@@ -31,8 +31,7 @@ Module W3_ADMIN
 	'+---------------------------------------------------------------------------+
 	Public Sub AppMain()
 		
-		Dim rc, i As Integer
-		Dim FMain As FrmMain
+		Dim rc As Integer
 		
 		'Считываем ини-файл на диске D:\BCCAS.INI
 		rc = ReadBCCASINI
@@ -96,19 +95,17 @@ Module W3_ADMIN
 		End If
 		' Reached when reading the INI or the security check returned nonzero.
 		Beep()
-		' Style 16 is the critical icon. The messages below use 64 (information) and 48
-		' (exclamation).
-		MsgBox("Критическая ошибка." & vbNewLine & "Приложение будет закрыто.", 16, "Сообщение об ошибке")
+		MsgBox("Критическая ошибка." & vbNewLine & "Приложение будет закрыто.", MsgBoxStyle.Critical, "Сообщение об ошибке")
 		End
 		
 NOT_AVAILABLE: 
 		Beep()
-		MsgBox("Отказано в доступе к данному приложению." & vbNewLine & "Возможно Вы являетесь Администратором или Авторизаторором Пользователей." & vbNewLine & "При входе в данное приложение укажите Имя и Пароль Пользователя.", 16, "Сообщение об ошибке")
+		MsgBox("Отказано в доступе к данному приложению." & vbNewLine & "Возможно Вы являетесь Администратором или Авторизаторором Пользователей." & vbNewLine & "При входе в данное приложение укажите Имя и Пароль Пользователя.", MsgBoxStyle.Critical, "Сообщение об ошибке")
 		End
 		
 Error_GBANK: 
 		Beep()
-		MsgBox("Ошибка записи информации в файл " & vbNewLine & gBCCASINIFileName & vbNewLine & Err.Description, 48, "Сообщение об ошибке")
+		MsgBox("Ошибка записи информации в файл " & vbNewLine & gBCCASINIFileName & vbNewLine & Err.Description, MsgBoxStyle.Exclamation, "Сообщение об ошибке")
 		End
 		
 NOT_KEY_PRG: 
@@ -135,7 +132,7 @@ ERR_DEMO:
 	Public Sub FillCmbResidents()
 		
 		Dim SqlAdapter As SqlDataAdapter
-		Dim myDateSet As New DataSet
+		Dim myDataSet As New DataSet
 		Dim i As Integer
 		
 		FrmUserD.FBOX.Items.Clear()
@@ -149,17 +146,17 @@ ERR_DEMO:
 			' sent.
 			SqlAdapter.SelectCommand.Parameters.AddWithValue("@NSET", "" & gUserNSet)
 			
-			SqlAdapter.Fill(myDateSet)
+			SqlAdapter.Fill(myDataSet)
 			
 			
-			For i = 0 To myDateSet.Tables(0).Rows.Count - 1
-				FrmUserD.FBOX.Items.Add(myDateSet.Tables(0).Rows(i).Item("NAMER"))
+			For i = 0 To myDataSet.Tables(0).Rows.Count - 1
+				FrmUserD.FBOX.Items.Add(myDataSet.Tables(0).Rows(i).Item("NAMER"))
 				
 				' This keeps aRESIDENT_ID index-aligned with FBOX.Items, so
 				' aRESIDENT_ID(FBOX.SelectedIndex) gives the resident of the chosen name. With no
 				' rows the array keeps the single 0 element from the ReDim above.
 				ReDim Preserve aRESIDENT_ID(i)
-				aRESIDENT_ID(i) = myDateSet.Tables(0).Rows(i).Item("RESIDENT_ID")
+				aRESIDENT_ID(i) = myDataSet.Tables(0).Rows(i).Item("RESIDENT_ID")
 			Next 
 			
 		Catch ex As Exception
@@ -211,9 +208,9 @@ ERR_DEMO:
 						MsgError("Изменения сохранены." & vbNewLine, "Корреция информации о пользователе")
 					Case 10
 						
-						MsgBox("Ошибка при сохранении изменений", 64, "Корреция информации о пользователе")
+						MsgBox("Ошибка при сохранении изменений", MsgBoxStyle.Information, "Корреция информации о пользователе")
 					Case 20
-						MsgBox("Дублирование информационных реквизитов при коррекции." & vbNewLine & "Пользователь с такими реквизитами уже есть.", 64, "Корреция информации о пользователе")
+						MsgBox("Дублирование информационных реквизитов при коррекции." & vbNewLine & "Пользователь с такими реквизитами уже есть.", MsgBoxStyle.Information, "Корреция информации о пользователе")
 				End Select
 				
 			Catch Ex As Exception
@@ -245,16 +242,16 @@ ERR_DEMO:
 		' ищем в цикле подстроку
 		For i = i To Cbox.Items.Count - 1
 			' The scan moves the combo selection item by item, and on a miss it is left on the
-			' last item. Both sides are uppercased and compare mode 1 is a text compare, so case
-			' is ignored. A StartPos past the last item skips the loop and reports not found.
+			' last item. Both sides are uppercased, so case is ignored. A StartPos past the last
+			' item skips the loop and reports not found.
 			Cbox.SelectedIndex = i
-			If InStr(1, UCase(Cbox.Text), UCase(Substr), 1) Then
+			If InStr(1, UCase(Cbox.Text), UCase(Substr), CompareMethod.Text) Then
 				Ret_Idx = i
 				Exit For
 			End If
 		Next i
 		If Ret_Idx = -1 Then
-			MsgBox("Клиент Банка не найден. Проверьте контекст поиска.", 64, "Поиск по наименованию Клиента Банка")
+			MsgBox("Клиент Банка не найден. Проверьте контекст поиска.", MsgBoxStyle.Information, "Поиск по наименованию Клиента Банка")
 		End If
 		' вернем значение индекса
 		FindSubStrInCMB = Ret_Idx
@@ -263,7 +260,7 @@ ERR_DEMO:
 	
 	Public Function DeleteUser(ByVal User_id As Integer) As Boolean
 		Dim SqlAdapter As SqlDataAdapter
-		Dim myDateSet As New DataSet
+		Dim myDataSet As New DataSet
 		Dim rc As Integer
 		
 		If StateWork = "DEL" Then
@@ -271,11 +268,9 @@ ERR_DEMO:
 			' reloads the grid. Only RC 10, RC 20 or an exception return False. Outside DEL mode
 			' the function returns False.
 			DeleteUser = True
-			' 289 = 1 (OK/Cancel) + 32 (question icon) + 256 (second button default), so Cancel is
-			' preselected. Only OK (1) deletes.
-			rc = MsgBox("Вы действительно хотите удалить пользователя?", 289, "Удаление пользователя")
+			rc = MsgBox("Вы действительно хотите удалить пользователя?", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Удаление пользователя")
 			
-			If rc = 1 Then
+			If rc = MsgBoxResult.Ok Then
 				Try
 					gConString.Open()
 					
@@ -283,10 +278,10 @@ ERR_DEMO:
 					"        @BANK_ID = " & gBANK_ID & "," & _
 					"        @W3_ID = " & User_id, gConString)
 					
-					SqlAdapter.Fill(myDateSet)
+					SqlAdapter.Fill(myDataSet)
 					
 					' RC 10 and 20 are failures. Any other value counts as deleted.
-					rc = myDateSet.Tables(0).Rows(0).Item("RC")
+					rc = myDataSet.Tables(0).Rows(0).Item("RC")
 					
 					Select Case rc
 						Case 10
@@ -294,7 +289,7 @@ ERR_DEMO:
 							MsgError("Удаление невозможно. Пользователя нет в базе данных." & vbNewLine, "Удаление пользователя")
 						Case 20
 							DeleteUser = False
-							MsgBox("Удаление невозможно. Ошибка", 64, "Удаление пользователя")
+							MsgBox("Удаление невозможно. Ошибка", MsgBoxStyle.Information, "Удаление пользователя")
 					End Select
 					
 				Catch Ex As Exception
@@ -320,23 +315,20 @@ ERR_DEMO:
 		Dim SqlAdapter As SqlDataAdapter
 		Dim FDataSet As New DataSet
 		Dim rc As Integer
-        Dim SqlText As String
 		
 		If StateWork = "INS" And NewPassword = True Then
 			Try
 				
                 gConString.Open()
 
-                SqlText = "EXECUTE W3_USERS_INSERT " & _
+                SqlAdapter = New SqlClient.SqlDataAdapter("EXECUTE W3_USERS_INSERT " & _
                   "        @BANK_ID = " & gBANK_ID & "," & _
                   "        @RESIDENT_ID = " & aRESIDENT_ID(FrmUserD.FBOX.SelectedIndex) & "," & _
                   "        @W3_USER_ID  = @W3_USER_ID  ," & _
                   "        @W3_USER_PW  = @W3_USER_PW," & _
                   "        @D_BEG  = " & FormatDateForSQL(D_beg) & "," & _
                   "        @D_END  = " & FormatDateForSQL(D_end) & "," & _
-                  "        @BLK_FLAG  = @BLK_FLAG"
-
-                SqlAdapter = New SqlClient.SqlDataAdapter(SqlText, gConString)
+                  "        @BLK_FLAG  = @BLK_FLAG", gConString)
 				SqlAdapter.SelectCommand.Parameters.AddWithValue("@W3_USER_ID", If(UserName, ""))
 				SqlAdapter.SelectCommand.Parameters.AddWithValue("@W3_USER_PW", If(UserPassword, ""))
 				SqlAdapter.SelectCommand.Parameters.AddWithValue("@BLK_FLAG", IIf(Len(Trim(Blk)) = 0, DBNull.Value, Blk))
@@ -348,9 +340,9 @@ ERR_DEMO:
 				' Only RC 0 and 10 show a message.
 				Select Case rc
 					Case 0
-						MsgBox("Информация сохранена.", 64, "Ввод информации о пользователе")
+						MsgBox("Информация сохранена.", MsgBoxStyle.Information, "Ввод информации о пользователе")
 					Case 10
-						MsgBox("Повторный ввод (дублирование) реквизитов пользователя." & vbNewLine & "Информация не сохранена.", 64, "Ввод информации о пользователе")
+						MsgBox("Повторный ввод (дублирование) реквизитов пользователя." & vbNewLine & "Информация не сохранена.", MsgBoxStyle.Information, "Ввод информации о пользователе")
 				End Select
 				
 			Catch Ex As Exception
@@ -367,11 +359,11 @@ ERR_DEMO:
 	Public Sub FillUsersKlientBank()
 		
 		Dim SqlAdapter As SqlDataAdapter
-		Dim myDateSet As New DataSet
+		Dim myDataSet As New DataSet
 		Dim r As DataRow
 		Dim newcol As Object
 		Dim varColumnName As String
-		Dim x, y, n As Integer
+		Dim x, y As Integer
 		Dim varBLK_FLAG As String
 		
 		Try
@@ -380,11 +372,11 @@ ERR_DEMO:
 			
 			SqlAdapter = New SqlClient.SqlDataAdapter("EXECUTE W3_USERS_SELECT " & "        @BANK_ID = " & gBANK_ID, gConString)
 			
-			SqlAdapter.Fill(myDateSet, "KLIENTS")
+			SqlAdapter.Fill(myDataSet, "KLIENTS")
 			
 			
 			FrmMain.FGRID.TableStyles.Clear()
-			FrmMain.FGRID.DataSource = myDateSet
+			FrmMain.FGRID.DataSource = myDataSet
 			FrmMain.FGRID.DataMember = "KLIENTS"
 			
 			Dim TableStyle As System.Windows.Forms.DataGridTableStyle = New System.Windows.Forms.DataGridTableStyle
@@ -396,11 +388,8 @@ ERR_DEMO:
 			TableStyle.RowHeadersVisible = True
 			TableStyle.AlternatingBackColor = Color.LightGray
 			
-			' This sets the local n declared above, not the module-level n.
-			n = myDateSet.Tables(0).Rows.Count
-			
-			For x = 0 To myDateSet.Tables(0).Rows.Count - 1
-				r = myDateSet.Tables(0).Rows(x)
+			For x = 0 To myDataSet.Tables(0).Rows.Count - 1
+				r = myDataSet.Tables(0).Rows(x)
 				' Only the in-memory copy changes: "*" becomes the text shown in the grid. Other
 				' values stay as stored, and NULL shows as empty through NullText.
 				If Not IsDBNull(r.Item("BLK_FLAG")) Then
@@ -416,12 +405,12 @@ ERR_DEMO:
 			
 			' Only the columns named below get a style. With a table style in place the grid shows
 			' just these, in result-set order.
-			For y = 0 To myDateSet.Tables(0).Columns.Count - 1
+			For y = 0 To myDataSet.Tables(0).Columns.Count - 1
 				newcol = New System.Windows.Forms.DataGridTextBoxColumn
 				newcol.ReadOnly = True
 				newcol.NullText = ""
 				newcol.Alignment = System.Windows.Forms.HorizontalAlignment.Left
-				varColumnName = Trim(myDateSet.Tables(0).Columns(y).ColumnName)
+				varColumnName = Trim(myDataSet.Tables(0).Columns(y).ColumnName)
 				
 				Select Case varColumnName
 					Case "W3_ID"
@@ -503,10 +492,10 @@ ERR_DEMO:
         ' Both sides are trimmed, so leading and trailing spaces are ignored. The compare is
         ' case-sensitive under the default Option Compare Binary.
         If Trim(oldPass) = Trim(newPass) Then
-            MsgBox("Введенный пароль авторизован", 48, "Подтверждение пароля")
+            MsgBox("Введенный пароль авторизован", MsgBoxStyle.Exclamation, "Подтверждение пароля")
             ConfirmPassword = True
         Else
-            MsgBox("Введенный пароль неверен", 48, "Подтверждение пароля")
+            MsgBox("Введенный пароль неверен", MsgBoxStyle.Exclamation, "Подтверждение пароля")
             ConfirmPassword = False
         End If
     End Function
@@ -521,7 +510,7 @@ ERR_DEMO:
 		
 		Dim rc As Integer
 		Dim SqlAdapter As SqlDataAdapter
-		Dim myDateSet As New DataSet
+		Dim myDataSet As New DataSet
 		Dim r As DataRow
 		
 		' Returns 0 on success, 8 when no bank row exists, and 16 on an exception.
@@ -534,10 +523,10 @@ ERR_DEMO:
 			
 			' The connection is not opened here; Fill opens and closes it itself. The gBANK_ID
 			' parameter hides the global, so only the gBank* globals and gKEY_PRG are set.
-			SqlAdapter.Fill(myDateSet, "BANKS")
+			SqlAdapter.Fill(myDataSet, "BANKS")
 			
-			If myDateSet.Tables(0).Rows.Count = 0 Then
-				MsgBox("Учетная запись Банка с номером " & gBANK_ID & " не найдена ." & vbNewLine & "Проверьте существование учетной записи Банка в приложении Настройка программных средств.", 64, "Сообщение")
+			If myDataSet.Tables(0).Rows.Count = 0 Then
+				MsgBox("Учетная запись Банка с номером " & gBANK_ID & " не найдена ." & vbNewLine & "Проверьте существование учетной записи Банка в приложении Настройка программных средств.", MsgBoxStyle.Information, "Сообщение")
 				rc = 8
 				' Jumping out of the Try still runs the Finally.
 				GoTo END_SELECT_INF_BANK
@@ -546,7 +535,7 @@ ERR_DEMO:
 			
 			'Запишем значения реквизитов Банка
 			
-			r = myDateSet.Tables(0).Rows.Item(0)
+			r = myDataSet.Tables(0).Rows.Item(0)
 			
 			'ОГРН Банка
 			If IsDBNull(r.Item("OGRNB")) Then

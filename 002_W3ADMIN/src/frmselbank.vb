@@ -2,7 +2,9 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Lists the rows returned by BANKS_SELECT and copies the chosen row into the shared gBank* fields.
-''' Every exit path closes the form with Dispose; none sets a DialogResult.
+''' Load_Grid (no rows or exactly one) and SelectBank close the form with Me.Close(); the Exit
+''' button disposes it. No code sets a DialogResult; only the Exit button's designer setting
+''' (Cancel) does.
 ''' </summary>
 Public Class frmselbank
 	Inherits System.Windows.Forms.Form
