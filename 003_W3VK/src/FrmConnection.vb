@@ -28,7 +28,7 @@ Public Class FrmConnection
 	''' fails, keys written before it stay saved.
 	''' </summary>
 	Private Sub SaveConnectionParms()
-		On Error GoTo L0
+		On Error GoTo ErrHand
 		Call INIFILES.SetPrivateIni("CONNECTION", "SQLServerName", Trim(tbSQLServerName.Text), gBCCASINIFileName)
 		Call INIFILES.SetPrivateIni("CONNECTION", "DataBaseName", Trim(tbDataBaseName.Text), gBCCASINIFileName)
 		Call INIFILES.SetPrivateIni("CONNECTION", "UserTmp_ID", Trim(tbUserTmp_ID.Text), gBCCASINIFileName)
@@ -39,7 +39,7 @@ Public Class FrmConnection
 		On Error GoTo 0
 		MsgBox("Информация сохранена.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Cообщение")
 		Exit Sub
-L0: 
+ErrHand: 
 		Beep()
         MsgBox("Ошибка записи информации в файл " & vbCrLf & gBCCASINIFileName & vbCrLf & Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Сообщение об ошибке")
 	End Sub

@@ -111,7 +111,7 @@ Partial Public Class FrmFindConfirm
             btnFindUp.Enabled = True
         End If
         ChangeResidentInComboBox(aFindRESIDENT_ID(intCurFindINDX))
-        If intStateFrmSPR_CONFIRM = 0 Then
+        If intStateFrmSPR_CONFIRM = gWinStateNormal Then
             ChangeSPR_CONFIRM_InComboBox(aFindSPR_ID(intCurFindINDX))
             ChangeSPR_CONFIRM_InGrid(aFindNPP(intCurFindINDX))
         End If
@@ -171,7 +171,6 @@ Partial Public Class FrmFindConfirm
         Dim viDS As New DataSet
         Dim viSqlAdapter As SqlDataAdapter
         Dim viSqlCommand As SqlCommand
-        Dim viFind As Integer
         Dim viCount As Integer
 
         btnFindDown.Enabled = False
@@ -208,7 +207,7 @@ Partial Public Class FrmFindConfirm
 
                 If viDS.Tables(0).Rows.Count = 0 Then
                     '---------------------------------- поиск не получился
-                    MsgBox("Подтверждающий документ не найден. Проверьте контекст поиска.", 64, Me.Text)
+                    MsgBox("Подтверждающий документ не найден. Проверьте контекст поиска.", MsgBoxStyle.Information, Me.Text)
                     tbN_GTD.Focus()
                 Else
                     '------------------------------- поиск получился
@@ -241,14 +240,13 @@ Partial Public Class FrmFindConfirm
             If UBound(aFindRESIDENT_ID) > 0 And UBound(aRESIDENT_ID) > 0 Then
                 intCurFindINDX = 0
                 ChangeResidentInComboBox(aFindRESIDENT_ID(0))
-                If intStateFrmSPR_CONFIRM = 0 Then
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then
                     ChangeSPR_CONFIRM_InComboBox(aFindSPR_ID(0))
                     ChangeSPR_CONFIRM_InGrid(aFindNPP(0))
                 End If
             End If
 
-            viFind = UBound(aFindNPP)
-            Select Case viFind
+            Select Case UBound(aFindNPP)
                 Case 0
                     btnFindDown.Enabled = False
                     btnFindUp.Enabled = False
@@ -272,7 +270,7 @@ Partial Public Class FrmFindConfirm
         If Len(Trim(tbN_GTD.Text)) = 0 And Len(Trim(tbKODD.Text)) = 0 And Len(Trim(tbVALP.Text)) = 0 And Len(Trim(tbSUMP.Text)) = 0 _
         And Len(Trim(tbVALK.Text)) = 0 And Len(Trim(tbSUMK.Text)) = 0 And Len(Trim(tbD_DOC_BEG.Text)) = 0 And Len(Trim(tbD_DOC_END.Text)) = 0 Then
             Check = False
-            MsgBox("Контекст поиска не указан.", 64, Me.Text)
+            MsgBox("Контекст поиска не указан.", MsgBoxStyle.Information, Me.Text)
             tbN_GTD.Focus()
             Exit Function
         End If
@@ -280,7 +278,7 @@ Partial Public Class FrmFindConfirm
         If Len(tbD_DOC_BEG.Text.Trim) <> 0 And Len(tbD_DOC_END.Text.Trim) <> 0 Then
             If FormatDateForEqual(tbD_DOC_BEG.Text) > FormatDateForEqual(tbD_DOC_END.Text) Then
                 Check = False
-                MsgBox("Неверный диапазон дат.", 64, Me.Text)
+                MsgBox("Неверный диапазон дат.", MsgBoxStyle.Information, Me.Text)
                 tbD_DOC_BEG.Focus()
                 Exit Function
             End If
@@ -300,7 +298,7 @@ Partial Public Class FrmFindConfirm
             btnFindDown.Enabled = True
         End If
         ChangeResidentInComboBox(aFindRESIDENT_ID(intCurFindINDX))
-        If intStateFrmSPR_CONFIRM = 0 Then
+        If intStateFrmSPR_CONFIRM = gWinStateNormal Then
             ChangeSPR_CONFIRM_InComboBox(aFindSPR_ID(intCurFindINDX))
             ChangeSPR_CONFIRM_InGrid(aFindNPP(intCurFindINDX))
         End If

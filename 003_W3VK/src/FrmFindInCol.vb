@@ -18,24 +18,23 @@ Public Class FrmFindInCol
         ' Whitespace-only input counts as empty, yet the untrimmed text is searched, so
         ' surrounding spaces take part in the match.
         If Len(Trim(tbFindText.Text)) = 0 Then
-            ' 64 shows the Information icon.
-            MsgBox("Контекст поиска не указан.", 64, Me.Text)
+            MsgBox("Контекст поиска не указан.", MsgBoxStyle.Information, Me.Text)
             tbFindText.Focus()
         Else
             ' True selects the downward search; the checkbox decides whether letter case matters.
             If Not W3_VK.REFRESH.FindInCol(tbFindText.Text, True, ChkRegistr.Checked) Then
-                MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", 64, Me.Text)
+                MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", MsgBoxStyle.Information, Me.Text)
             End If
         End If
     End Sub
 
     Private Sub btnFindUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFindUp.Click
         If Len(Trim(tbFindText.Text)) = 0 Then
-            MsgBox("Контекст поиска не указан.", 64, Me.Text)
+            MsgBox("Контекст поиска не указан.", MsgBoxStyle.Information, Me.Text)
             tbFindText.Focus()
         Else
             If Not W3_VK.REFRESH.FindInCol(tbFindText.Text, False, ChkRegistr.Checked) Then
-                MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", 64, Me.Text)
+                MsgBox("Информация не найдена." & Chr(13) & Chr(10) & "Проверьте контекст поиска.", MsgBoxStyle.Information, Me.Text)
             End If
         End If
     End Sub

@@ -54,7 +54,7 @@ Public Class FrmPassword
     End Sub
 
     Private Sub tbUserName_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbUserName.KeyDown
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             tbUserPassword.Focus()
         End If
     End Sub
@@ -149,7 +149,7 @@ ErrHand:
 
     Private Sub tbUserPassword_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbUserPassword.KeyDown
 
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             ' Enter with an empty name returns to the name box instead of signing in.
             If Len(Trim(tbUserName.Text)) = 0 Then
                 tbUserName.Focus()

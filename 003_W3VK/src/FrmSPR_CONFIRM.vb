@@ -22,7 +22,7 @@ Public Class FrmSPR_CONFIRM
     Private Sub FrmSPR_CONFIRM_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' States used here are 0 for shown, 1 for minimized and 3 for hidden; Activated reloads
         ' the data when it sees 3.
-        intStateFrmSPR_CONFIRM = 3 ' При следующем открытии формы будет выполнен оператор REFRESH
+        intStateFrmSPR_CONFIRM = gWinStateHide ' При следующем открытии формы будет выполнен оператор REFRESH
 
         SPR_CONFIRM_Count = 0
         ' Cancelling keeps the form and its controls alive, so a later reopen only shows it again.
@@ -32,7 +32,7 @@ Public Class FrmSPR_CONFIRM
     End Sub
 
     Private Sub FrmSPR_CONFIRM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        intStateFrmSPR_CONFIRM = 0
+        intStateFrmSPR_CONFIRM = gWinStateNormal
         ' These must be bound before FillSPR_CONFIRM_Project, since the shared loaders dereference
         ' them.
         FGrid = Me.GridSPR_CONFIRM
@@ -351,8 +351,8 @@ Public Class FrmSPR_CONFIRM
         strLastMDIForm = Tag
 
         ' The form was closed and hidden, so reload for the resident that is current now.
-        If intStateFrmSPR_CONFIRM = 3 Then
-            intStateFrmSPR_CONFIRM = 0
+        If intStateFrmSPR_CONFIRM = gWinStateHide Then
+            intStateFrmSPR_CONFIRM = gWinStateNormal
             FillSPR_CONFIRM_Project(gCurID.RESIDENT_ID)
         End If
 
@@ -389,7 +389,7 @@ Public Class FrmSPR_CONFIRM
 
     Private Sub FrmSPR_CONFIRM_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         If Me.WindowState = FormWindowState.Minimized Then
-            intStateFrmSPR_CONFIRM = 1
+            intStateFrmSPR_CONFIRM = gWinStateMin
             FrmMain.FToolBarAdd.Enabled = False
             FrmMain.FToolBarEdit.Enabled = False
             FrmMain.FToolBarDelete.Enabled = False
@@ -399,8 +399,8 @@ Public Class FrmSPR_CONFIRM
         End If
         ' Restoring counts only after a minimize, so ordinary resizes do not re-enable buttons or
         ' reload.
-        If WindowState = FormWindowState.Normal And intStateFrmSPR_CONFIRM = 1 Then
-            intStateFrmSPR_CONFIRM = 0
+        If WindowState = FormWindowState.Normal And intStateFrmSPR_CONFIRM = gWinStateMin Then
+            intStateFrmSPR_CONFIRM = gWinStateNormal
             FrmMain.FToolBarAdd.Enabled = True
             FrmMain.FToolBarEdit.Enabled = True
             FrmMain.FToolBarDelete.Enabled = True

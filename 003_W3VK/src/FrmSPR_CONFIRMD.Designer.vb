@@ -24,7 +24,7 @@ Partial Class FrmSPR_CONFIRMD
    Friend WithEvents cmbNameVALP As System.Windows.Forms.ComboBox
    Friend WithEvents cmbVALP As System.Windows.Forms.ComboBox
    Friend WithEvents tbNPP As System.Windows.Forms.TextBox
-   Friend WithEvents па As System.Windows.Forms.Label
+   Friend WithEvents lblKKURS As System.Windows.Forms.Label
    Friend WithEvents Label15 As System.Windows.Forms.Label
    Friend WithEvents Label14 As System.Windows.Forms.Label
    Friend WithEvents Label12 As System.Windows.Forms.Label
@@ -36,7 +36,7 @@ Partial Class FrmSPR_CONFIRMD
    Friend WithEvents tbD_DOC As System.Windows.Forms.TextBox
    Friend WithEvents Label4 As System.Windows.Forms.Label
    Friend WithEvents cmdAdd As System.Windows.Forms.Button
-   Friend WithEvents cmbExit As System.Windows.Forms.Button
+   Friend WithEvents cmdExit As System.Windows.Forms.Button
    Friend WithEvents chkKOR As System.Windows.Forms.CheckBox
    Friend WithEvents cmbVALK As System.Windows.Forms.ComboBox
    Friend WithEvents cmbNameVALK As System.Windows.Forms.ComboBox
@@ -76,7 +76,7 @@ Partial Class FrmSPR_CONFIRMD
       Me.cmbKODD = New System.Windows.Forms.ComboBox()
       Me.tbD_DOC = New System.Windows.Forms.TextBox()
       Me.tbNPP = New System.Windows.Forms.TextBox()
-      Me.па = New System.Windows.Forms.Label()
+      Me.lblKKURS = New System.Windows.Forms.Label()
       Me.Label15 = New System.Windows.Forms.Label()
       Me.Label14 = New System.Windows.Forms.Label()
       Me.Label12 = New System.Windows.Forms.Label()
@@ -86,7 +86,7 @@ Partial Class FrmSPR_CONFIRMD
       Me.Label6 = New System.Windows.Forms.Label()
       Me.Label3 = New System.Windows.Forms.Label()
       Me.cmdAdd = New System.Windows.Forms.Button()
-      Me.cmbExit = New System.Windows.Forms.Button()
+      Me.cmdExit = New System.Windows.Forms.Button()
       Me.Label5 = New System.Windows.Forms.Label()
       Me.LN_PS = New System.Windows.Forms.Label()
       Me.Label11 = New System.Windows.Forms.Label()
@@ -156,7 +156,7 @@ Partial Class FrmSPR_CONFIRMD
       Me.GroupBox1.Controls.Add(Me.cmbKODD)
       Me.GroupBox1.Controls.Add(Me.tbD_DOC)
       Me.GroupBox1.Controls.Add(Me.tbNPP)
-      Me.GroupBox1.Controls.Add(Me.па)
+      Me.GroupBox1.Controls.Add(Me.lblKKURS)
       Me.GroupBox1.Controls.Add(Me.Label15)
       Me.GroupBox1.Controls.Add(Me.Label14)
       Me.GroupBox1.Controls.Add(Me.Label12)
@@ -320,14 +320,14 @@ Partial Class FrmSPR_CONFIRMD
       Me.tbNPP.TabIndex = 3
       Me.tbNPP.Text = ""
       '
-      'па
+      'lblKKURS
       '
-      Me.па.BackColor = System.Drawing.Color.Silver
-      Me.па.Location = New System.Drawing.Point(8, 208)
-      Me.па.Name = "па"
-      Me.па.Size = New System.Drawing.Size(208, 19)
-      Me.па.TabIndex = 76
-      Me.па.Text = "Кросс курс"
+      Me.lblKKURS.BackColor = System.Drawing.Color.Silver
+      Me.lblKKURS.Location = New System.Drawing.Point(8, 208)
+      Me.lblKKURS.Name = "lblKKURS"
+      Me.lblKKURS.Size = New System.Drawing.Size(208, 19)
+      Me.lblKKURS.TabIndex = 76
+      Me.lblKKURS.Text = "Кросс курс"
       '
       'Label15
       '
@@ -410,15 +410,15 @@ Partial Class FrmSPR_CONFIRMD
       Me.cmdAdd.TabIndex = 17
       Me.cmdAdd.Text = "Добавить"
       '
-      'cmbExit
+      'cmdExit
       '
-      Me.cmbExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
-      Me.cmbExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-      Me.cmbExit.Location = New System.Drawing.Point(440, 424)
-      Me.cmbExit.Name = "cmbExit"
-      Me.cmbExit.Size = New System.Drawing.Size(120, 24)
-      Me.cmbExit.TabIndex = 18
-      Me.cmbExit.Text = "Выход"
+      Me.cmdExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
+      Me.cmdExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+      Me.cmdExit.Location = New System.Drawing.Point(440, 424)
+      Me.cmdExit.Name = "cmdExit"
+      Me.cmdExit.Size = New System.Drawing.Size(120, 24)
+      Me.cmdExit.TabIndex = 18
+      Me.cmdExit.Text = "Выход"
       '
       'Label5
       '
@@ -477,7 +477,7 @@ Partial Class FrmSPR_CONFIRMD
       Me.ClientSize = New System.Drawing.Size(563, 455)
       Me.Controls.Add(Me.LN_PS)
       Me.Controls.Add(Me.Label5)
-      Me.Controls.Add(Me.cmbExit)
+      Me.Controls.Add(Me.cmdExit)
       Me.Controls.Add(Me.cmdAdd)
       Me.Controls.Add(Me.GroupBox1)
       Me.Controls.Add(Me.tbD_PRED)

@@ -560,11 +560,11 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbNumberSpravki_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbNumberSpravki.KeyDown
-      If e.KeyCode = 13 Then tbD_PRED.Focus()
+      If e.KeyCode = Keys.Enter Then tbD_PRED.Focus()
    End Sub
 
    Private Sub tbD_PRED_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbD_PRED.KeyDown
-      If e.KeyCode = 13 Then tbNPP.Focus()
+      If e.KeyCode = Keys.Enter Then tbNPP.Focus()
    End Sub
 
    Private Sub tbNPP_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbNPP.GotFocus
@@ -572,7 +572,7 @@ Public Class FrmSPR_CONFIRMD
 
 
    Private Sub tbNPP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbNPP.KeyDown
-      If e.KeyCode = 13 Then tbD_DOC.Focus()
+      If e.KeyCode = Keys.Enter Then tbD_DOC.Focus()
    End Sub
 
    Private Sub tbD_DOC_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbD_DOC.GotFocus
@@ -583,11 +583,11 @@ Public Class FrmSPR_CONFIRMD
 
 
    Private Sub tbD_DOC_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbD_DOC.KeyDown
-      If e.KeyCode = 13 Then cmbKODD.Focus()
+      If e.KeyCode = Keys.Enter Then cmbKODD.Focus()
    End Sub
 
    Private Sub cmbKODD_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbKODD.KeyDown
-      If e.KeyCode = 13 Then tbN_GTD.Focus()
+      If e.KeyCode = Keys.Enter Then tbN_GTD.Focus()
    End Sub
 
    Private Sub tbN_GTD_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbN_GTD.GotFocus
@@ -595,11 +595,11 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbN_GTD_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbN_GTD.KeyDown
-      If e.KeyCode = 13 Then cmbVALP.Focus()
+      If e.KeyCode = Keys.Enter Then cmbVALP.Focus()
    End Sub
 
    Private Sub cmbVALP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbVALP.KeyDown
-      If e.KeyCode = 13 Then tbSUMP.Focus()
+      If e.KeyCode = Keys.Enter Then tbSUMP.Focus()
    End Sub
 
    Private Sub cmbVALP_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbVALP.KeyPress
@@ -643,7 +643,7 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbSUMP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSUMP.KeyDown
-      If e.KeyCode = 13 Then cmbVALK.Focus()
+      If e.KeyCode = Keys.Enter Then cmbVALK.Focus()
    End Sub
 
    Private Sub tbSUMK_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.GotFocus
@@ -651,7 +651,7 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbSUMK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSUMK.KeyDown
-      If e.KeyCode = 13 Then tbKKURS.Focus()
+      If e.KeyCode = Keys.Enter Then tbKKURS.Focus()
    End Sub
 
    Private Sub tbKKURS_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbKKURS.GotFocus
@@ -659,12 +659,12 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbKKURS_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbKKURS.KeyDown
-      If e.KeyCode = 13 Then chkKOR.Focus()
+      If e.KeyCode = Keys.Enter Then chkKOR.Focus()
    End Sub
 
    Private Sub chkKOR_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles chkKOR.KeyDown
       ' tbNumberSpravki is disabled in Load, so in this form Enter here always goes to tbPrim.
-      If e.KeyCode = 13 Then
+      If e.KeyCode = Keys.Enter Then
          If tbNumberSpravki.Enabled = True Then
             tbNumberSpravki.Focus()
          Else
@@ -732,7 +732,7 @@ Public Class FrmSPR_CONFIRMD
       FiltrInputNumber(tbNumberSpravki)
    End Sub
    Private Sub cmbVALK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbVALK.KeyDown
-      If e.KeyCode = 13 Then tbSUMK.Focus()
+      If e.KeyCode = Keys.Enter Then tbSUMK.Focus()
    End Sub
    Private Sub cmbVALK_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbVALK.KeyPress
       If e.KeyChar = Chr(13) Then e.Handled = True
@@ -755,7 +755,7 @@ Public Class FrmSPR_CONFIRMD
       cmbVALK.SelectedIndex = cmbNameVALK.SelectedIndex
    End Sub
    Private Sub cmbNameVALK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbNameVALK.KeyDown
-      If e.KeyCode = 13 Then tbSUMK.Focus()
+      If e.KeyCode = Keys.Enter Then tbSUMK.Focus()
    End Sub
    Private Sub cmbNameVALK_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbNameVALK.KeyPress
       If e.KeyChar = Chr(13) Then e.Handled = True
@@ -793,7 +793,7 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub cmbTYPE_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbTYPE.KeyDown
-      If e.KeyCode = 13 Then tbPrim.Focus()
+      If e.KeyCode = Keys.Enter Then tbPrim.Focus()
    End Sub
 
    Private Sub tbPrim_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbPrim.TextChanged
@@ -801,7 +801,7 @@ Public Class FrmSPR_CONFIRMD
    End Sub
 
    Private Sub tbPrim_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbPrim.KeyDown
-      If e.KeyCode = 13 Then tbNPP.Focus()
+      If e.KeyCode = Keys.Enter Then tbNPP.Focus()
    End Sub
 
    Private Sub FrmSPR_CONFIRMD_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate

@@ -9,7 +9,7 @@ Partial Public Class FrmSPR_RUB
 
     Private Sub FrmSPR_RUB_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' State 3 marks the form as hidden, so the next Activated reloads the data.
-        intStateFrmSPR_RUB = 3
+        intStateFrmSPR_RUB = gWinStateHide
         SPR_RUB_Count = 0
         ' Cancelling keeps this instance and its shared control references alive; the form is only
         ' hidden.
@@ -27,7 +27,7 @@ Partial Public Class FrmSPR_RUB
         ' A RESIDENT_ID of 0 means no client is selected; nothing is loaded and the shared
         ' references stay unset.
         If gCurID.RESIDENT_ID <> 0 Then
-            intStateFrmSPR_RUB = 0
+            intStateFrmSPR_RUB = gWinStateNormal
             ' The shared references are only assigned here, so the shared loaders need this form
             ' loaded with a client chosen first.
             FGrid = GridSPR_RUB
@@ -292,8 +292,8 @@ Partial Public Class FrmSPR_RUB
     Private Sub FrmSPR_RUB_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         strLastMDIForm = Tag
         ' Reloads only after the form was closed (state 3), not on every activation.
-        If intStateFrmSPR_RUB = 3 Then
-            intStateFrmSPR_RUB = 0
+        If intStateFrmSPR_RUB = gWinStateHide Then
+            intStateFrmSPR_RUB = gWinStateNormal
             FillSPR_RUB(gCurID.RESIDENT_ID)
         End If
         FrmMain.FToolBarFiltr.Enabled = True
@@ -336,7 +336,7 @@ Partial Public Class FrmSPR_RUB
     Private Sub FrmSPR_RUB_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' State 1 marks the form as minimized; all its toolbar commands are switched off.
         If Me.WindowState = FormWindowState.Minimized Then
-            intStateFrmSPR_RUB = 1
+            intStateFrmSPR_RUB = gWinStateMin
             'отключаем все кнопки 
             FrmMain.FToolBarAdd.Enabled = False
             FrmMain.FToolBarEdit.Enabled = False
@@ -348,8 +348,8 @@ Partial Public Class FrmSPR_RUB
         End If
         ' Only a restore from minimized (state 1) switches the commands back on and reloads the
         ' list.
-        If Me.WindowState = FormWindowState.Normal And intStateFrmSPR_RUB = 1 Then
-            intStateFrmSPR_RUB = 0
+        If Me.WindowState = FormWindowState.Normal And intStateFrmSPR_RUB = gWinStateMin Then
+            intStateFrmSPR_RUB = gWinStateNormal
             FrmMain.FToolBarAdd.Enabled = True
             FrmMain.FToolBarEdit.Enabled = True
             FrmMain.FToolBarDelete.Enabled = True
@@ -367,8 +367,8 @@ Partial Public Class FrmSPR_RUB
     Private Sub MnuAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuAdd.Click
         ' RUB_DEL is set before the dialog opens: 0 here, -1 for delete.
         RUB_DEL = 0
-        Dim V As New FrmSPR_RUBD
-        V.ShowDialog()
+        Dim frmRub As New FrmSPR_RUBD
+        frmRub.ShowDialog()
     End Sub
 
     Private Sub MnuEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuEdit.Click
@@ -376,14 +376,14 @@ Partial Public Class FrmSPR_RUB
         ' The add flags are reset so the edit dialog opens in edit mode.
         SPR_RUB_ADD = 0
         SPR_OPR_ADD = 0
-        Dim V As New FrmSPR_RUBD
-        V.ShowDialog()
+        Dim frmRub As New FrmSPR_RUBD
+        frmRub.ShowDialog()
     End Sub
 
     Private Sub MnuDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDel.Click
         RUB_DEL = -1
-        Dim V As New FrmSPR_RUBD
-        V.ShowDialog()
+        Dim frmRub As New FrmSPR_RUBD
+        frmRub.ShowDialog()
     End Sub
 
     Private Sub MnuToOPLATA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuToOPLATA.Click

@@ -25,7 +25,7 @@ Partial Class FrmSPR_RUBD
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents cmdAdd As System.Windows.Forms.Button
-    Friend WithEvents cmbExit As System.Windows.Forms.Button
+    Friend WithEvents cmdExit As System.Windows.Forms.Button
     Friend WithEvents tbD_ZACH As System.Windows.Forms.TextBox
     Friend WithEvents cmbKODOP As System.Windows.Forms.ComboBox
     Friend WithEvents tbSUM_RUB As System.Windows.Forms.TextBox
@@ -36,7 +36,7 @@ Partial Class FrmSPR_RUBD
     Friend WithEvents Label15 As System.Windows.Forms.Label
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents cmbNumSchet As System.Windows.Forms.ComboBox
-    Friend WithEvents па As System.Windows.Forms.Label
+    Friend WithEvents lblKKURS As System.Windows.Forms.Label
     Friend WithEvents tbKKURS As System.Windows.Forms.TextBox
     Friend WithEvents cmbVALK As System.Windows.Forms.ComboBox
     Friend WithEvents cmbNameVALK As System.Windows.Forms.ComboBox
@@ -66,7 +66,7 @@ Partial Class FrmSPR_RUBD
         Me.cmbNameVALK = New System.Windows.Forms.ComboBox
         Me.cmbVALK = New System.Windows.Forms.ComboBox
         Me.tbKKURS = New System.Windows.Forms.TextBox
-        Me.па = New System.Windows.Forms.Label
+        Me.lblKKURS = New System.Windows.Forms.Label
         Me.tbSUMK = New System.Windows.Forms.TextBox
         Me.Label15 = New System.Windows.Forms.Label
         Me.Label14 = New System.Windows.Forms.Label
@@ -81,7 +81,7 @@ Partial Class FrmSPR_RUBD
         Me.Label6 = New System.Windows.Forms.Label
         Me.Label3 = New System.Windows.Forms.Label
         Me.cmdAdd = New System.Windows.Forms.Button
-        Me.cmbExit = New System.Windows.Forms.Button
+        Me.cmdExit = New System.Windows.Forms.Button
         Me.GroupBox2 = New System.Windows.Forms.GroupBox
         Me.cmbNumSchet = New System.Windows.Forms.ComboBox
         Me.cmbNumberSpravki = New System.Windows.Forms.ComboBox
@@ -138,7 +138,7 @@ Partial Class FrmSPR_RUBD
         Me.GroupBox1.Controls.Add(Me.cmbNameVALK)
         Me.GroupBox1.Controls.Add(Me.cmbVALK)
         Me.GroupBox1.Controls.Add(Me.tbKKURS)
-        Me.GroupBox1.Controls.Add(Me.па)
+        Me.GroupBox1.Controls.Add(Me.lblKKURS)
         Me.GroupBox1.Controls.Add(Me.tbSUMK)
         Me.GroupBox1.Controls.Add(Me.Label15)
         Me.GroupBox1.Controls.Add(Me.Label14)
@@ -238,14 +238,14 @@ Partial Class FrmSPR_RUBD
         Me.tbKKURS.TabIndex = 12
         Me.tbKKURS.Text = ""
         '
-        'па
+        'lblKKURS
         '
-        Me.па.BackColor = System.Drawing.Color.Silver
-        Me.па.Location = New System.Drawing.Point(8, 184)
-        Me.па.Name = "па"
-        Me.па.Size = New System.Drawing.Size(208, 18)
-        Me.па.TabIndex = 87
-        Me.па.Text = "Кросс курс"
+        Me.lblKKURS.BackColor = System.Drawing.Color.Silver
+        Me.lblKKURS.Location = New System.Drawing.Point(8, 184)
+        Me.lblKKURS.Name = "lblKKURS"
+        Me.lblKKURS.Size = New System.Drawing.Size(208, 18)
+        Me.lblKKURS.TabIndex = 87
+        Me.lblKKURS.Text = "Кросс курс"
         '
         'tbSUMK
         '
@@ -373,15 +373,15 @@ Partial Class FrmSPR_RUBD
         Me.cmdAdd.TabIndex = 13
         Me.cmdAdd.Text = "Добавить"
         '
-        'cmbExit
+        'cmdExit
         '
-        Me.cmbExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cmbExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.cmbExit.Location = New System.Drawing.Point(439, 400)
-        Me.cmbExit.Name = "cmbExit"
-        Me.cmbExit.Size = New System.Drawing.Size(120, 23)
-        Me.cmbExit.TabIndex = 14
-        Me.cmbExit.Text = "Выход"
+        Me.cmdExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.cmdExit.Location = New System.Drawing.Point(439, 400)
+        Me.cmdExit.Name = "cmdExit"
+        Me.cmdExit.Size = New System.Drawing.Size(120, 23)
+        Me.cmdExit.TabIndex = 14
+        Me.cmdExit.Text = "Выход"
         '
         'GroupBox2
         '
@@ -422,7 +422,7 @@ Partial Class FrmSPR_RUBD
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 13)
         Me.ClientSize = New System.Drawing.Size(570, 431)
         Me.Controls.Add(Me.GroupBox2)
-        Me.Controls.Add(Me.cmbExit)
+        Me.Controls.Add(Me.cmdExit)
         Me.Controls.Add(Me.cmdAdd)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.tbD_PRED)

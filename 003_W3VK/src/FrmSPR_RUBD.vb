@@ -230,41 +230,41 @@ Public Class FrmSPR_RUBD
     Private Function Check() As Boolean
 
         Check = True
-        Dim Node As Object
+        Dim ctlNumberSpravki As Object
         If Parent_Form = "FrmOplata" And SPR_RUB_ADD = 0 And SPR_OPR_ADD = -1 Then
-            Node = Me.cmbNumberSpravki
+            ctlNumberSpravki = Me.cmbNumberSpravki
         Else
-            Node = Me.tbNumberSpravki
+            ctlNumberSpravki = Me.tbNumberSpravki
         End If
-        If Len(Trim(Node.Text)) = 0 Then
+        If Len(Trim(ctlNumberSpravki.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует номер справки.", 48, Me.Text)
-            Node.Focus()
+            MsgBox("Отсутствует номер справки.", MsgBoxStyle.Exclamation, Me.Text)
+            ctlNumberSpravki.Focus()
             Check = False
             Exit Function
         Else
             Try
                 ' Text above the Integer range throws in CInt and gets the same message as a
                 ' non-positive number.
-                If CInt(Node.Text.Trim) <= 0 Then
+                If CInt(ctlNumberSpravki.Text.Trim) <= 0 Then
                     Beep()
-                    MsgBox("Некорректное значение номера справки.", 48, Me.Text)
-                    Node.Focus()
+                    MsgBox("Некорректное значение номера справки.", MsgBoxStyle.Exclamation, Me.Text)
+                    ctlNumberSpravki.Focus()
                     Check = False
                     Exit Function
 
                 End If
             Catch ex As Exception
                 Beep()
-                MsgBox("Некорректное значение номера справки.", 48, Me.Text)
-                Node.Focus()
+                MsgBox("Некорректное значение номера справки.", MsgBoxStyle.Exclamation, Me.Text)
+                ctlNumberSpravki.Focus()
                 Check = False
                 Exit Function
             End Try
         End If
         If Len(Me.tbD_PRED.Text.Trim) = 0 Then
             Beep()
-            MsgBox("Некорректное значение даты.", 48, Me.Text)
+            MsgBox("Некорректное значение даты.", MsgBoxStyle.Exclamation, Me.Text)
             Me.tbD_PRED.Focus()
             Check = False
             Exit Function
@@ -273,7 +273,7 @@ Public Class FrmSPR_RUBD
 
         If Len(Trim(Me.cmbNumSchet.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует номер счета.", 48, Me.Text)
+            MsgBox("Отсутствует номер счета.", MsgBoxStyle.Exclamation, Me.Text)
             Me.cmbNumSchet.Focus()
             Check = False
             Exit Function
@@ -282,42 +282,42 @@ Public Class FrmSPR_RUBD
             Try
                 If CInt(Me.tbNPP.Text.Trim) <= 0 Then
                     Beep()
-                    MsgBox("Некорректное значение номера п/п", 48, Me.Text)
+                    MsgBox("Некорректное значение номера п/п", MsgBoxStyle.Exclamation, Me.Text)
                     Me.tbNPP.Focus()
                     Check = False
                     Exit Function
                 End If
             Catch ex As Exception
                 Beep()
-                MsgBox("Некорректное значение номера п/п", 48, Me.Text)
+                MsgBox("Некорректное значение номера п/п", MsgBoxStyle.Exclamation, Me.Text)
                 Me.tbNPP.Focus()
                 Check = False
                 Exit Function
             End Try
         Else
             Beep()
-            MsgBox("Отсутствует номер п/п.", 48, Me.Text)
+            MsgBox("Отсутствует номер п/п.", MsgBoxStyle.Exclamation, Me.Text)
             Me.tbNPP.Focus()
             Check = False
             Exit Function
         End If
         If Len(Trim(Me.tbD_ZACH.Text)) = 0 Then
             Beep()
-            MsgBox("Некорректное значение даты.", 48, Me.Text)
+            MsgBox("Некорректное значение даты.", MsgBoxStyle.Exclamation, Me.Text)
             Me.tbD_ZACH.Focus()
             Check = False
             Exit Function
         End If
         If Len(Trim(Me.cmbKODOP.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует код вида валютной операции.", 48, Me.Text)
+            MsgBox("Отсутствует код вида валютной операции.", MsgBoxStyle.Exclamation, Me.Text)
             Me.cmbKODOP.Focus()
             Check = False
             Exit Function
         End If
         If Len(Trim(Me.tbSUM_RUB.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует сумма платежа.", 48, Me.Text)
+            MsgBox("Отсутствует сумма платежа.", MsgBoxStyle.Exclamation, Me.Text)
             Me.tbSUM_RUB.Focus()
             Check = False
             Exit Function
@@ -327,7 +327,7 @@ Public Class FrmSPR_RUBD
                 ' throws, and Check returns False without any message.
                 If Me.tbSUM_RUB.Text <= 0 Then
                     Beep()
-                    MsgBox("Некорректное значение суммы.", 48, Me.Text)
+                    MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                     Me.tbSUM_RUB.Focus()
                     Check = False
                     Exit Function
@@ -340,14 +340,14 @@ Public Class FrmSPR_RUBD
 
         If Len(Trim(Me.cmbPS.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует № ПС.", 48, Me.Text)
+            MsgBox("Отсутствует № ПС.", MsgBoxStyle.Exclamation, Me.Text)
             Me.cmbPS.Focus()
             Check = False
             Exit Function
         End If
         If Len(Trim(Me.tbSUMK.Text)) = 0 Then
             Beep()
-            MsgBox("Отсутствует сумма платежа в валюте цены контракта.", 48, Me.Text)
+            MsgBox("Отсутствует сумма платежа в валюте цены контракта.", MsgBoxStyle.Exclamation, Me.Text)
             Me.tbSUMK.Focus()
             Check = False
             Exit Function
@@ -355,7 +355,7 @@ Public Class FrmSPR_RUBD
             Try
                 If Me.tbSUMK.Text <= 0 Then
                     Beep()
-                    MsgBox("Некорректное значение суммы.", 48, Me.Text)
+                    MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                     Me.tbSUMK.Focus()
                     Check = False
                     Exit Function
@@ -456,13 +456,13 @@ Public Class FrmSPR_RUBD
 
     End Sub
 
-    Private Sub tbSUM_VALK_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.TextChanged
+    Private Sub tbSUMK_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.TextChanged
 
         FiltrInputSum(Me.tbSUMK)
 
     End Sub
 
-    Private Sub tbSUM_VALK_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.LostFocus
+    Private Sub tbSUMK_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.LostFocus
         FormatInputSum(Me.tbSUMK)
 
         ' 643 is the ISO 4217 numeric code of the rouble. A rouble contract always has a rate of 1
@@ -486,13 +486,13 @@ Public Class FrmSPR_RUBD
         End If
     End Sub
 
-    Private Sub tbSUM_VALK_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.GotFocus
+    Private Sub tbSUMK_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbSUMK.GotFocus
         Me.tbSUMK.SelectionLength = 0
 
     End Sub
 
 
-    Private Sub tbSUM_VALK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSUMK.KeyDown
+    Private Sub tbSUMK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSUMK.KeyDown
 
         If e.KeyCode = Keys.Enter Then Me.tbKKURS.Focus()
 
@@ -523,18 +523,18 @@ Public Class FrmSPR_RUBD
     Private Sub FrmSPR_RUBD_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         ' KeyPreview is on, so the form sees Enter first. Marking it handled suppresses the
         ' default Enter behaviour. Moving between fields is done by the KeyDown handlers.
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
 
     End Sub
     Private Sub cmbNumSchet_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbNumSchet.KeyPress
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
 
     Private Sub cmbKODOP_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbKODOP.KeyPress
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
     Private Sub cmbPS_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbPS.KeyPress
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
 
     Private Sub cmbKODOP_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbKODOP.Validated
@@ -645,7 +645,7 @@ Public Class FrmSPR_RUBD
 
     Private Sub cmbVALK_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbVALK.KeyPress
 
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
     Private Sub cmbNameVALK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbNameVALK.KeyDown
 
@@ -654,7 +654,7 @@ Public Class FrmSPR_RUBD
     End Sub
     Private Sub cmbNameVALK_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbNameVALK.KeyPress
 
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
 
     Private Sub cmbNameVALK_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbNameVALK.SelectedIndexChanged
@@ -677,7 +677,7 @@ Public Class FrmSPR_RUBD
 
     End Sub
     Private Sub cmbNumberSpravki_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbNumberSpravki.KeyPress
-        If CStr(e.KeyChar) = Chr(13) Then e.Handled = True
+        If e.KeyChar = Chr(13) Then e.Handled = True
     End Sub
 
 
@@ -727,7 +727,7 @@ Public Class FrmSPR_RUBD
 
     End Sub
 
-    Private Sub cmbExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbExit.Click
+    Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
         Me.Close()
     End Sub
 End Class

@@ -23,7 +23,7 @@ Public Class FrmSPR_VAL_OPR
 
     Private Sub FrmSPR_VAL_OPR_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' State 3 marks the form as closed. Activated refills the combo only from this state.
-        intStateFrmSPR_VAL_OPR = 3
+        intStateFrmSPR_VAL_OPR = gWinStateHide
         SPR_VAL_OPR_Count = 0
         ' Cancelling the close and hiding keeps this instance and its controls alive, so the
         ' Shared fields stay valid. The form is hidden, never disposed, here.
@@ -33,7 +33,7 @@ Public Class FrmSPR_VAL_OPR
     End Sub
 
     Private Sub FrmSPR_VAL_OPR_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        intStateFrmSPR_VAL_OPR = 0
+        intStateFrmSPR_VAL_OPR = gWinStateNormal
         ' Load_Grid reads these fields, so they must be set before anything calls it.
         FGrid = Me.GridSPR_VAL_OPR
         FCombobox = Me.cmbSPR_VAL_OPR
@@ -284,8 +284,8 @@ Public Class FrmSPR_VAL_OPR
         strLastMDIForm = Me.Tag
         ' The list is refilled only after the form was closed and hidden (state 3). A plain
         ' re-activation keeps the current selection.
-        If (intStateFrmSPR_VAL_OPR = 3) Then
-            intStateFrmSPR_VAL_OPR = 0
+        If (intStateFrmSPR_VAL_OPR = gWinStateHide) Then
+            intStateFrmSPR_VAL_OPR = gWinStateNormal
             FillSPR_VAL_OPR(gCurID.RESIDENT_ID)
         End If
         ' Filter and refresh are always available while this form is active.
@@ -329,14 +329,14 @@ Public Class FrmSPR_VAL_OPR
         ' Minimizing sets state 1 and disables the editing buttons. Only a restore from state
         ' 1 turns them back on and reloads the list.
         If Me.WindowState = FormWindowState.Minimized Then
-            intStateFrmSPR_VAL_OPR = 1
+            intStateFrmSPR_VAL_OPR = gWinStateMin
             FrmMain.FToolBarAdd.Enabled = False
             FrmMain.FToolBarEdit.Enabled = False
             FrmMain.FToolBarDelete.Enabled = False
             FrmMain.FToolBarFiltr.Enabled = False
         End If
-        If Me.WindowState = FormWindowState.Normal And intStateFrmSPR_VAL_OPR = 1 Then
-            intStateFrmSPR_VAL_OPR = 0
+        If Me.WindowState = FormWindowState.Normal And intStateFrmSPR_VAL_OPR = gWinStateMin Then
+            intStateFrmSPR_VAL_OPR = gWinStateNormal
             FrmMain.FToolBarAdd.Enabled = True
             FrmMain.FToolBarEdit.Enabled = True
             FrmMain.FToolBarDelete.Enabled = True
@@ -412,7 +412,7 @@ Public Class FrmSPR_VAL_OPR
         Call ResetEnableBotton()
     End Sub
 
-    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblDATE_SIGN.Click
+    Private Sub lblDATE_SIGN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblDATE_SIGN.Click
 
     End Sub
 End Class

@@ -22,7 +22,7 @@ Partial Class FrmSPR_VAL_OPRD
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents tbD_PRED As System.Windows.Forms.TextBox
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents па As System.Windows.Forms.Label
+    Friend WithEvents lblKKURS As System.Windows.Forms.Label
     Friend WithEvents Label15 As System.Windows.Forms.Label
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents Label13 As System.Windows.Forms.Label
@@ -50,7 +50,7 @@ Partial Class FrmSPR_VAL_OPRD
     Friend WithEvents cmbNumSchet As System.Windows.Forms.ComboBox
     Friend WithEvents tbN_UVED As System.Windows.Forms.TextBox
     Friend WithEvents tbNPP As System.Windows.Forms.TextBox
-    Friend WithEvents cmbExit As System.Windows.Forms.Button
+    Friend WithEvents cmdExit As System.Windows.Forms.Button
     Friend WithEvents tbNumberSpravki As System.Windows.Forms.TextBox
     Friend WithEvents cmdAdd As System.Windows.Forms.Button
     Friend WithEvents cmbVALK As System.Windows.Forms.ComboBox
@@ -91,7 +91,7 @@ Partial Class FrmSPR_VAL_OPRD
         Me.cmbNumSchet = New System.Windows.Forms.ComboBox
         Me.tbN_UVED = New System.Windows.Forms.TextBox
         Me.tbNPP = New System.Windows.Forms.TextBox
-        Me.па = New System.Windows.Forms.Label
+        Me.lblKKURS = New System.Windows.Forms.Label
         Me.Label15 = New System.Windows.Forms.Label
         Me.Label14 = New System.Windows.Forms.Label
         Me.Label13 = New System.Windows.Forms.Label
@@ -107,7 +107,7 @@ Partial Class FrmSPR_VAL_OPRD
         Me.Label3 = New System.Windows.Forms.Label
         Me.Label17 = New System.Windows.Forms.Label
         Me.cmdAdd = New System.Windows.Forms.Button
-        Me.cmbExit = New System.Windows.Forms.Button
+        Me.cmdExit = New System.Windows.Forms.Button
         Me.tbNumberSpravki = New System.Windows.Forms.TextBox
         Me.cmbNumberSpravki = New System.Windows.Forms.ComboBox
         Me.ToolTipKODOP = New System.Windows.Forms.ToolTip(Me.components)
@@ -166,7 +166,7 @@ Partial Class FrmSPR_VAL_OPRD
         Me.GroupBox1.Controls.Add(Me.cmbNumSchet)
         Me.GroupBox1.Controls.Add(Me.tbN_UVED)
         Me.GroupBox1.Controls.Add(Me.tbNPP)
-        Me.GroupBox1.Controls.Add(Me.па)
+        Me.GroupBox1.Controls.Add(Me.lblKKURS)
         Me.GroupBox1.Controls.Add(Me.Label15)
         Me.GroupBox1.Controls.Add(Me.Label14)
         Me.GroupBox1.Controls.Add(Me.Label13)
@@ -371,14 +371,14 @@ Partial Class FrmSPR_VAL_OPRD
         Me.tbNPP.TabIndex = 3
         Me.tbNPP.Text = ""
         '
-        'па
+        'lblKKURS
         '
-        Me.па.BackColor = System.Drawing.Color.Silver
-        Me.па.Location = New System.Drawing.Point(8, 329)
-        Me.па.Name = "па"
-        Me.па.Size = New System.Drawing.Size(225, 19)
-        Me.па.TabIndex = 76
-        Me.па.Text = "Кросс курс"
+        Me.lblKKURS.BackColor = System.Drawing.Color.Silver
+        Me.lblKKURS.Location = New System.Drawing.Point(8, 329)
+        Me.lblKKURS.Name = "lblKKURS"
+        Me.lblKKURS.Size = New System.Drawing.Size(225, 19)
+        Me.lblKKURS.TabIndex = 76
+        Me.lblKKURS.Text = "Кросс курс"
         '
         'Label15
         '
@@ -515,15 +515,15 @@ Partial Class FrmSPR_VAL_OPRD
         Me.cmdAdd.TabIndex = 20
         Me.cmdAdd.Text = "Добавить"
         '
-        'cmbExit
+        'cmdExit
         '
-        Me.cmbExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cmbExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
-        Me.cmbExit.Location = New System.Drawing.Point(440, 488)
-        Me.cmbExit.Name = "cmbExit"
-        Me.cmbExit.Size = New System.Drawing.Size(120, 24)
-        Me.cmbExit.TabIndex = 21
-        Me.cmbExit.Text = "Выход"
+        Me.cmdExit.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdExit.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.cmdExit.Location = New System.Drawing.Point(440, 488)
+        Me.cmdExit.Name = "cmdExit"
+        Me.cmdExit.Size = New System.Drawing.Size(120, 24)
+        Me.cmdExit.TabIndex = 21
+        Me.cmdExit.Text = "Выход"
         '
         'tbNumberSpravki
         '
@@ -556,7 +556,7 @@ Partial Class FrmSPR_VAL_OPRD
         Me.Controls.Add(Me.tbNumberSpravki)
         Me.Controls.Add(Me.tbD_PRED)
         Me.Controls.Add(Me.cmdAdd)
-        Me.Controls.Add(Me.cmbExit)
+        Me.Controls.Add(Me.cmdExit)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)

@@ -20,7 +20,7 @@ Public Class FrmSPR_VAL_OPRD
         ' The owner's form name decides later whether the certificate number comes from
         ' cmbNumberSpravki.
         If Not IsNothing(Me.Owner) Then
-            Parent_Form = CType(Me.Owner, Form).Name
+            Parent_Form = Me.Owner.Name
         Else
             Parent_Form = ""
         End If
@@ -227,7 +227,7 @@ Public Class FrmSPR_VAL_OPRD
     End Sub
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-        Dim Command As SqlClient.SqlDataAdapter
+        Dim Adapter As SqlClient.SqlDataAdapter
 
         Dim DataSet As DataSet = New DataSet
         Dim SPR_VAL_OPR_Direction As String
@@ -257,7 +257,7 @@ Public Class FrmSPR_VAL_OPRD
 
             ' The bank and resident ids are inserted from globals, while the entered values go as
             ' parameters; @RC is passed as 0 and the result comes back in the RC column.
-            Command = New SqlClient.SqlDataAdapter _
+            Adapter = New SqlClient.SqlDataAdapter _
             ("EXECUTE W3_SPR_VAL_OPR_PROJECT_UPDATE_VK " _
             & "@BANK_ID           = " & gBANK_ID _
             & ", @RESIDENT_ID       = " & gCurID.RESIDENT_ID _
@@ -266,13 +266,13 @@ Public Class FrmSPR_VAL_OPRD
             & ", @PRIM_OPER         = @PRIM_OPER" _
             & ",  @RC                = 0" _
             , gConString)
-            Command.SelectCommand.Parameters.AddWithValue("@SPR_ID_PROJECT", SPR_ID.Trim)
-            Command.SelectCommand.Parameters.AddWithValue("@NPP", tbNPP.Text.Trim)
+            Adapter.SelectCommand.Parameters.AddWithValue("@SPR_ID_PROJECT", SPR_ID.Trim)
+            Adapter.SelectCommand.Parameters.AddWithValue("@NPP", tbNPP.Text.Trim)
             ' An empty remark is stored as NULL, not as an empty string.
-            Command.SelectCommand.Parameters.AddWithValue("@PRIM_OPER", IIf(Len(Trim(tbPrim.Text)) = 0, DBNull.Value, Trim(tbPrim.Text)))
+            Adapter.SelectCommand.Parameters.AddWithValue("@PRIM_OPER", IIf(Len(Trim(tbPrim.Text)) = 0, DBNull.Value, Trim(tbPrim.Text)))
 
             DataSet.Clear()
-            Command.Fill(DataSet)
+            Adapter.Fill(DataSet)
             ' The procedure must return a result set whose first row has an RC column. An empty
             ' result throws and lands in the Catch. RC 10 stops with an error, RC 0 confirms, and
             ' any other code passes silently to the refresh.
@@ -310,7 +310,7 @@ Public Class FrmSPR_VAL_OPRD
     ''' </summary>
     Public Shared Sub Delete_SPR_VAL_OPR()
 
-        Dim Command As SqlClient.SqlDataAdapter
+        Dim Adapter As SqlClient.SqlDataAdapter
 
         Dim DataSet As DataSet = New DataSet
         Dim rc As Integer
@@ -323,13 +323,13 @@ Public Class FrmSPR_VAL_OPRD
               MsgBoxStyle.OkCancel + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Удаление валютной операции")
         End If
 
-        ' 1 is the OK result of the confirmation box; Cancel leaves everything untouched.
-        If rc = 1 Then
+        ' Cancel leaves everything untouched.
+        If rc = MsgBoxResult.Ok Then
 
             If SPR_DEL = -1 Then
                 Try
 
-                    Command = New SqlClient.SqlDataAdapter _
+                    Adapter = New SqlClient.SqlDataAdapter _
                     ("EXECUTE SPR_VAL_OPR_DELETE " _
                     & " @BANK_ID     = " & gBANK_ID _
                     & ", @RESIDENT_ID = " & gCurID.RESIDENT_ID _
@@ -339,10 +339,10 @@ Public Class FrmSPR_VAL_OPRD
                     , gConString)
                     ' The SPR_ID comes from the DS_SPR row at the parent combo index, so the combo
                     ' items and the DS_SPR rows must stay aligned.
-                    Command.SelectCommand.Parameters.AddWithValue("@SPR_ID", FrmSPR_VAL_OPR.DS_SPR.Tables(0).Rows(FrmSPR_VAL_OPR.FCombobox.SelectedIndex).Item("SPR_ID"))
+                    Adapter.SelectCommand.Parameters.AddWithValue("@SPR_ID", FrmSPR_VAL_OPR.DS_SPR.Tables(0).Rows(FrmSPR_VAL_OPR.FCombobox.SelectedIndex).Item("SPR_ID"))
                     ' An unset user name is sent as an empty string rather than NULL.
-                    Command.SelectCommand.Parameters.AddWithValue("@USER_ID", If(gAppUserName, ""))
-                    Command.Fill(DataSet)
+                    Adapter.SelectCommand.Parameters.AddWithValue("@USER_ID", If(gAppUserName, ""))
+                    Adapter.Fill(DataSet)
                     rc = DataSet.Tables(0).Rows(0).Item("RC")
 
                     Select Case rc
@@ -370,7 +370,7 @@ Public Class FrmSPR_VAL_OPRD
             Else
                 Try
 
-                    Command = New SqlClient.SqlDataAdapter _
+                    Adapter = New SqlClient.SqlDataAdapter _
                     ("EXECUTE SPR_VAL_OPR_DELETE_BY_ID " _
                     & " @BANK_ID     = " & gBANK_ID _
                     & ", @RESIDENT_ID = " & gCurID.RESIDENT_ID _
@@ -379,10 +379,10 @@ Public Class FrmSPR_VAL_OPRD
                     & ", @USER_ID     = @USER_ID" _
                     & ", @RC          = 0" _
                     , gConString)
-                    Command.SelectCommand.Parameters.AddWithValue("@SPR_ID", FrmSPR_VAL_OPR.DS_SPR.Tables(0).Rows(FrmSPR_VAL_OPR.FCombobox.SelectedIndex).Item("SPR_ID"))
-                    Command.SelectCommand.Parameters.AddWithValue("@NPP", FrmSPR_VAL_OPR.FGrid.Item(FrmSPR_VAL_OPR.FGrid.CurrentRowIndex, 0))
-                    Command.SelectCommand.Parameters.AddWithValue("@USER_ID", If(gAppUserName, ""))
-                    Command.Fill(DataSet)
+                    Adapter.SelectCommand.Parameters.AddWithValue("@SPR_ID", FrmSPR_VAL_OPR.DS_SPR.Tables(0).Rows(FrmSPR_VAL_OPR.FCombobox.SelectedIndex).Item("SPR_ID"))
+                    Adapter.SelectCommand.Parameters.AddWithValue("@NPP", FrmSPR_VAL_OPR.FGrid.Item(FrmSPR_VAL_OPR.FGrid.CurrentRowIndex, 0))
+                    Adapter.SelectCommand.Parameters.AddWithValue("@USER_ID", If(gAppUserName, ""))
+                    Adapter.Fill(DataSet)
                     rc = DataSet.Tables(0).Rows(0).Item("RC")
 
                     Select Case rc
@@ -444,35 +444,35 @@ Public Class FrmSPR_VAL_OPRD
     End Function
 
     Private Function Check() As Boolean
-        Dim Dim1 As Integer
-        Dim Dim2 As Double
+        Dim intNumber As Integer
+        Dim dblSum As Double
         Dim res As Boolean
-        Dim tmp
+        Dim ctlNumberSpravki
 
         res = True
 
 
         If Parent_Form = "FrmOplata" And SPRAdd = 0 And VAL_OPRAdd = -1 Then
-            tmp = cmbNumberSpravki
+            ctlNumberSpravki = cmbNumberSpravki
         Else
-            tmp = tbNumberSpravki
+            ctlNumberSpravki = tbNumberSpravki
         End If
 
-        If Len(Trim(tmp.Text)) = 0 Then
+        If Len(Trim(ctlNumberSpravki.Text)) = 0 Then
             Beep()
             MsgBox("Отсутствует номер справки о валютных операциях.", MsgBoxStyle.Exclamation, Me.Text)
-            tmp.Focus()
+            ctlNumberSpravki.Focus()
             res = False
             Exit Function
         Else
             Try
                 ' Assigning the text to an Integer converts it. Non-numeric text or a number above
                 ' Integer range throws and is reported as an incorrect value.
-                Dim1 = (tmp.Text.Trim)
-                If Dim1 <= 0 Then
+                intNumber = (ctlNumberSpravki.Text.Trim)
+                If intNumber <= 0 Then
                     Beep()
                     MsgBox("Некорректное значение номера справки.", MsgBoxStyle.Exclamation, Me.Text)
-                    tmp.Focus()
+                    ctlNumberSpravki.Focus()
                     res = False
                     Exit Function
                 End If
@@ -480,7 +480,7 @@ Public Class FrmSPR_VAL_OPRD
             Catch ex As Exception
                 Beep()
                 MsgBox("Некорректное значение номера справки", MsgBoxStyle.Exclamation, Me.Text)
-                tmp.Focus()
+                ctlNumberSpravki.Focus()
                 res = False
                 Exit Function
             End Try
@@ -496,8 +496,8 @@ Public Class FrmSPR_VAL_OPRD
 
         If Len(Trim(tbNPP.Text)) > 0 Then
             Try
-                Dim1 = (tbNPP.Text.Trim)
-                If Dim1 <= 0 Then
+                intNumber = (tbNPP.Text.Trim)
+                If intNumber <= 0 Then
                     Beep()
                     MsgBox("Некорректное значение номера п/п", MsgBoxStyle.Exclamation, Me.Text)
                     tbNPP.Focus()
@@ -577,8 +577,8 @@ Public Class FrmSPR_VAL_OPRD
             Exit Function
         Else
             Try
-                Dim2 = (tbSUMP.Text)
-                If Dim2 <= 0 Then
+                dblSum = (tbSUMP.Text)
+                If dblSum <= 0 Then
                     Beep()
                     MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                     tbSUMP.Focus()
@@ -630,8 +630,8 @@ Public Class FrmSPR_VAL_OPRD
                 res = False
             Else
                 Try
-                    Dim2 = (tbSUMK.Text)
-                    If Dim2 <= 0 Then
+                    dblSum = (tbSUMK.Text)
+                    If dblSum <= 0 Then
                         Beep()
                         MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                         tbSUMK.Focus()
@@ -645,8 +645,8 @@ Public Class FrmSPR_VAL_OPRD
                 End Try
 
                 Try
-                    Dim2 = (tbKKURS.Text)
-                    If Dim2 <= 0 Then
+                    dblSum = (tbKKURS.Text)
+                    If dblSum <= 0 Then
                         Beep()
                         MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                         tbKKURS.Focus()
@@ -943,7 +943,7 @@ Public Class FrmSPR_VAL_OPRD
         End If
     End Sub
 
-    Private Sub cmbExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbExit.Click
+    Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
         Me.Close()
     End Sub
 

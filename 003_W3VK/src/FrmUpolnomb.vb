@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Public Class FrmUpolnomb
     Inherits System.Windows.Forms.Form
 
-    Private Sub TextBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbUpolnombFIO.TextChanged
+    Private Sub TbUpolnombFIO_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbUpolnombFIO.TextChanged
 
     End Sub
     Private Sub FrmUpolnomb_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -43,7 +43,7 @@ Public Class FrmUpolnomb
                 ' A write failure jumps to ErrorHandler, so if the name fails, the position is
                 ' never written.
                 On Error GoTo ErrorHandler
-                SetPrivateIni("W3_VK", "UPOLNOMB_FIO", gUPOLNOMB_FIO, gBCCASINIFileName)
+                SetPrivateIni(gAppName, "UPOLNOMB_FIO", gUPOLNOMB_FIO, gBCCASINIFileName)
                 On Error GoTo 0
             End If
 
@@ -53,7 +53,7 @@ Public Class FrmUpolnomb
             Else
                 gUPOLNOMB_DOL = TbUpolnombDOL.Text
                 On Error GoTo ErrorHandler
-                SetPrivateIni("W3_VK", "UPOLNOMB_DOL", gUPOLNOMB_DOL, gBCCASINIFileName)
+                SetPrivateIni(gAppName, "UPOLNOMB_DOL", gUPOLNOMB_DOL, gBCCASINIFileName)
                 On Error GoTo 0
             End If
 

@@ -41,9 +41,8 @@ Partial Public Class FrmVAL_OPR_Sort
     ''' </summary>
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         If cmbFieldFoSort1.SelectedIndex >= 0 Then
-            Dim n As Integer = cmbFieldFoSort1.SelectedIndex
             ' Index 0 is skipped, so several boxes may all be "(не сортировать)".
-            If n > 0 Then
+            If cmbFieldFoSort1.SelectedIndex > 0 Then
                 If (cmbFieldFoSort1.SelectedIndex = cmbFieldFoSort2.SelectedIndex) Or (cmbFieldFoSort1.SelectedIndex = cmbFieldFoSort3.SelectedIndex) Then
                     Beep()
                     MsgBox("Проверьте, что поле 'Сортировать по' не является тем же.", MsgBoxStyle.Exclamation, Me.Text)
@@ -53,8 +52,7 @@ Partial Public Class FrmVAL_OPR_Sort
             End If
         End If
         If cmbFieldFoSort2.SelectedIndex >= 0 Then
-            Dim n As Integer = cmbFieldFoSort2.SelectedIndex
-            If n > 0 Then
+            If cmbFieldFoSort2.SelectedIndex > 0 Then
                 If (cmbFieldFoSort2.SelectedIndex = cmbFieldFoSort1.SelectedIndex) Or (cmbFieldFoSort2.SelectedIndex = cmbFieldFoSort3.SelectedIndex) Then
                     Beep()
                     MsgBox("Проверьте, что поле 'Затем по' не является тем же.", MsgBoxStyle.Exclamation, Me.Text)
@@ -64,8 +62,7 @@ Partial Public Class FrmVAL_OPR_Sort
             End If
         End If
         If cmbFieldFoSort3.SelectedIndex >= 0 Then
-            Dim n As Integer = cmbFieldFoSort3.SelectedIndex
-            If n > 0 Then
+            If cmbFieldFoSort3.SelectedIndex > 0 Then
                 If (cmbFieldFoSort3.SelectedIndex = cmbFieldFoSort1.SelectedIndex) Or (cmbFieldFoSort3.SelectedIndex = cmbFieldFoSort2.SelectedIndex) Then
                     Beep()
                     MsgBox("Проверьте, что поле 'В последнюю очередь, по' не является тем же.", MsgBoxStyle.Exclamation, Me.Text)

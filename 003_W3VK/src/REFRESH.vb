@@ -13,23 +13,23 @@ Module REFRESH
     'Переменная для хранения строки последней открытой MDI формы
     Public strLastMDIForm As String
     'Переменные для хранения состояния открытий форм
-    Public intStateFrmScheta As Integer = -1
+    Public intStateFrmScheta As Integer = gWinStateNothing
     ''' <summary>
     ''' These values gate the fill and refresh routines: a form is filled only when its value is 0.
     ''' All start at -1.
     ''' </summary>
-    Public intStateFrmUpolnomR As Integer = -1
-    Public intStateFrmIn_Partner As Integer = -1
-    Public intStateFrmResidents As Integer = -1
-    Public intStateFrmSPR_VAL_OPR As Integer = -1
-    Public intStateFrmSPR_RUB As Integer = -1
-    Public intStateFrmListPS_Contract As Integer = -1
-    Public intStateFrmListPS_Credit As Integer = -1
-    Public intStateFrmSPR_CONFIRM As Integer = -1
-    Public intStateFrmOplata As Integer = -1
-    Public intStateFrmOBESPECH As Integer = -1
-    Public intStateFrmREZERV As Integer = -1
-    Public intStateFrmKREDIT As Integer = -1
+    Public intStateFrmUpolnomR As Integer = gWinStateNothing
+    Public intStateFrmIn_Partner As Integer = gWinStateNothing
+    Public intStateFrmResidents As Integer = gWinStateNothing
+    Public intStateFrmSPR_VAL_OPR As Integer = gWinStateNothing
+    Public intStateFrmSPR_RUB As Integer = gWinStateNothing
+    Public intStateFrmListPS_Contract As Integer = gWinStateNothing
+    Public intStateFrmListPS_Credit As Integer = gWinStateNothing
+    Public intStateFrmSPR_CONFIRM As Integer = gWinStateNothing
+    Public intStateFrmOplata As Integer = gWinStateNothing
+    Public intStateFrmOBESPECH As Integer = gWinStateNothing
+    Public intStateFrmREZERV As Integer = gWinStateNothing
+    Public intStateFrmKREDIT As Integer = gWinStateNothing
 
     Public aRESIDENT_ID() As Integer
     Public aPS_ID() As Integer
@@ -164,10 +164,9 @@ Module REFRESH
     ''' </summary>
     Public Sub FillSPR_VAL_OPR(ByRef intNewRESIDENT_ID As Integer)
         Dim Davtor As SqlClient.SqlDataAdapter
-        Dim DS_SPR_VAL_OPR As New DataSet
         Dim I As Integer
 
-        If intStateFrmSPR_VAL_OPR = 0 Then
+        If intStateFrmSPR_VAL_OPR = gWinStateNormal Then
             Try
 
                 Davtor = New SqlClient.SqlDataAdapter("EXECUTE W3_SPR_VAL_OPR_PROJECT_SELECT_VK @BANK_ID = " & gBANK_ID & ", @RESIDENT_ID = " & gCurID.RESIDENT_ID, gConString)
@@ -256,10 +255,9 @@ Module REFRESH
     ''' </summary>
     Public Sub FillSPR_RUB(ByRef intNewRESIDENT_ID As Integer)
         Dim Davtor As SqlClient.SqlDataAdapter
-        Dim DS_SPR_RUB As New DataSet
         Dim I As Integer
 
-        If intStateFrmSPR_RUB = 0 Then
+        If intStateFrmSPR_RUB = gWinStateNormal Then
 
             Try
                 Davtor = New SqlClient.SqlDataAdapter("EXECUTE  W3_SPR_RUB_SELECT_VK  @BANK_ID     = " & gBANK_ID & ", @RESIDENT_ID = " & gCurID.RESIDENT_ID, gConString)
@@ -729,11 +727,10 @@ Module REFRESH
     ''' </summary>
     Public Sub FillSPR_CONFIRM_Project(ByVal intNewRESIDENT_ID As Integer)
         Dim Davtor As SqlClient.SqlDataAdapter
-        Dim DS_SPR_CONFIRM As New DataSet
         Dim I As Integer
 
         'проверяет открыта ли форма
-        If intStateFrmSPR_CONFIRM = 0 Then
+        If intStateFrmSPR_CONFIRM = gWinStateNormal Then
 
             Try
                 Davtor = New SqlClient.SqlDataAdapter("EXECUTE W3_SPR_CONFIRM_PROJECT_SELECT_VK  @BANK_ID     = " & gBANK_ID & ", @RESIDENT_ID = " & gCurID.RESIDENT_ID, gConString)
@@ -1140,7 +1137,7 @@ Module REFRESH
         Dim intPosition As Integer
         Dim i As Integer
 
-        If intStateFrmSPR_CONFIRM = 0 Then
+        If intStateFrmSPR_CONFIRM = gWinStateNormal Then
             Flag = False
             'Поиск NPP
             For i = 0 To SPR_CONFIRM_GridCount - 1
@@ -1184,7 +1181,7 @@ Module REFRESH
     Public Function MDIChildsExist() As Boolean
         'Функция возвращает TRUE, если существует какая-нибудь MDI форма, 
         'иначе возвращает FALSE
-        If intStateFrmSPR_VAL_OPR = 0 Or intStateFrmSPR_RUB = 0 Or intStateFrmSPR_CONFIRM = 0 Then
+        If intStateFrmSPR_VAL_OPR = gWinStateNormal Or intStateFrmSPR_RUB = gWinStateNormal Or intStateFrmSPR_CONFIRM = gWinStateNormal Then
             Return True
         Else
             Return False
@@ -1215,24 +1212,24 @@ Module REFRESH
         ' обновление данных По Клиенты
         Select Case UCase(strLastMDIForm)
             Case "FRMSPR_VAL_OPR"
-                If intStateFrmSPR_RUB = 0 Then FillSPR_RUB(intNewRESIDENT_ID)
-                If intStateFrmSPR_CONFIRM = 0 Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
-                If intStateFrmSPR_VAL_OPR = 0 Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
+                If intStateFrmSPR_RUB = gWinStateNormal Then FillSPR_RUB(intNewRESIDENT_ID)
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
+                If intStateFrmSPR_VAL_OPR = gWinStateNormal Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
 
             Case "FRMSPR_RUB"
-                If intStateFrmSPR_VAL_OPR = 0 Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
-                If intStateFrmSPR_CONFIRM = 0 Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
-                If intStateFrmSPR_RUB = 0 Then FillSPR_RUB(intNewRESIDENT_ID)
+                If intStateFrmSPR_VAL_OPR = gWinStateNormal Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
+                If intStateFrmSPR_RUB = gWinStateNormal Then FillSPR_RUB(intNewRESIDENT_ID)
 
             Case "FRMSPR_CONFIRM"
-                If intStateFrmSPR_VAL_OPR = 0 Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
-                If intStateFrmSPR_RUB = 0 Then FillSPR_RUB(intNewRESIDENT_ID)
-                If intStateFrmSPR_CONFIRM = 0 Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
+                If intStateFrmSPR_VAL_OPR = gWinStateNormal Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
+                If intStateFrmSPR_RUB = gWinStateNormal Then FillSPR_RUB(intNewRESIDENT_ID)
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
 
             Case Else
-                If intStateFrmSPR_VAL_OPR = 0 Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
-                If intStateFrmSPR_RUB = 0 Then FillSPR_RUB(intNewRESIDENT_ID)
-                If intStateFrmSPR_CONFIRM = 0 Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
+                If intStateFrmSPR_VAL_OPR = gWinStateNormal Then FillSPR_VAL_OPR(intNewRESIDENT_ID)
+                If intStateFrmSPR_RUB = gWinStateNormal Then FillSPR_RUB(intNewRESIDENT_ID)
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then FillSPR_CONFIRM_Project(intNewRESIDENT_ID)
         End Select
 
     End Sub

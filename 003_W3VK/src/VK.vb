@@ -32,7 +32,7 @@ Module VK
       If errlev <> 0 Then GoTo ErrorsLabel
 
       ' Only the "USER" role may run this application; every other role goes to NotUserLabel.
-      If gUserRole = "USER" Then
+      If gUserRole = gRoleUSER Then
 
          'пользователи ПАК ВК
          Common.MakeConnectionString()
@@ -97,7 +97,7 @@ Module VK
 
 ErrorsLabel:
       Beep()
-      MsgBox("Критическая ошибка." & vbCrLf & "Приложение будет закрыто.", CType(MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, MsgBoxStyle), "Сообщение об ошибке")
+      MsgBox("Критическая ошибка." & vbCrLf & "Приложение будет закрыто.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Сообщение об ошибке")
       End
 
 NotUserLabel:
@@ -525,7 +525,7 @@ CheckDemoLabel:
                 ",         @NSET = @NSET", gConString)
             ' Concatenating with "" turns a Nothing gUserNSet into an empty string, so the
             ' parameter always has a value.
-            SQLAdapter.SelectCommand.Parameters.AddWithValue("@NSET", CStr("" & gUserNSet))
+            SQLAdapter.SelectCommand.Parameters.AddWithValue("@NSET", "" & gUserNSet)
             SQLAdapter.Fill(DS)
 
             If DS.Tables(0).Rows.Count <= 0 Then
@@ -849,20 +849,20 @@ CheckDemoLabel:
       ' contract kind, 22 reserve. Characters 9, 14, 19 and 21 are never read, so any character
       ' there passes.
       Dim blnFlagResults As Boolean = True
-      Dim intResultCastType As Integer
-      Dim strPasteString As String
+      Dim intPart As Integer
+      Dim strPart As String
 
       Message = ""
 
       '--- Проверки значений составных частей ---
 
       'год - первые 2 цифры
-      strPasteString = Mid(PS, 1, 2)
+      strPart = Mid(PS, 1, 2)
       ' A number shorter than 22 characters fails at the first field for which Mid returns "",
       ' because CInt of an empty string throws.
       Try
-         intResultCastType = CInt(strPasteString)
-         If intResultCastType > Today.Year Mod 100 Then
+         intPart = CInt(strPart)
+         If intPart > Today.Year Mod 100 Then
             blnFlagResults = False
             Message = "Некорректное значение года в номере Паспорта сделки."
             Return blnFlagResults
@@ -874,10 +874,10 @@ CheckDemoLabel:
       End Try
 
       'месяц - следующие 2 цифры
-      strPasteString = Mid(PS, 3, 2)
+      strPart = Mid(PS, 3, 2)
       Try
-         intResultCastType = CInt(strPasteString)
-         If intResultCastType < 1 Or intResultCastType > 12 Then
+         intPart = CInt(strPart)
+         If intPart < 1 Or intPart > 12 Then
             blnFlagResults = False
             Message = "Некорректное значение месяца в номере Паспорта сделки."
             Return blnFlagResults
@@ -889,12 +889,12 @@ CheckDemoLabel:
       End Try
 
       'порядковый номер - следующие 4 цифры
-      strPasteString = Mid(PS, 5, 4)
+      strPart = Mid(PS, 5, 4)
       Try
-         intResultCastType = CInt(strPasteString)
+         intPart = CInt(strPart)
          ' Four characters cannot exceed 9999, so this test in practice rejects only zero or
          ' negative values.
-         If intResultCastType < 1 Or intResultCastType > 9999 Then
+         If intPart < 1 Or intPart > 9999 Then
             blnFlagResults = False
             Message = "Некорректное значение порядкового номера Паспорта сделки."
             Return blnFlagResults
@@ -906,13 +906,13 @@ CheckDemoLabel:
       End Try
 
       'регистрационный номер банка - следующие 4 цифры
-      strPasteString = Mid(PS, 10, 4)
+      strPart = Mid(PS, 10, 4)
       Try
 
-         intResultCastType = CInt(strPasteString)
+         intPart = CInt(strPart)
          ' The bank registration number only has to be numeric and non-zero. It is not compared
          ' with gBankRegNumber here.
-         If intResultCastType = 0 Then
+         If intPart = 0 Then
             blnFlagResults = False
             Message = "Некорректное значение регистрационного номера банка в номере Паспорта сделки."
             Return blnFlagResults
@@ -924,10 +924,10 @@ CheckDemoLabel:
       End Try
 
       'регистрационный номер дополнительного офиса - следующие 4 цифры
-      strPasteString = Mid(PS, 15, 4)
+      strPart = Mid(PS, 15, 4)
       ' Any numeric office value is accepted, including 0000.
       Try
-         intResultCastType = CInt(strPasteString)
+         intPart = CInt(strPart)
       Catch
          blnFlagResults = False
          Message = "Некорректное значение регистрационного номера банка в номере Паспорта сделки."
@@ -935,10 +935,10 @@ CheckDemoLabel:
       End Try
 
       'код вида контракта - 1 цифра
-      strPasteString = Mid(PS, 20, 1)
+      strPart = Mid(PS, 20, 1)
       Try
-         intResultCastType = CInt(strPasteString)
-         If intResultCastType < 1 Or intResultCastType > 9 Then
+         intPart = CInt(strPart)
+         If intPart < 1 Or intPart > 9 Then
             blnFlagResults = False
             Message = "Некорректное значение кода вида контракта в номере Паспорта сделки."
             Return blnFlagResults
@@ -950,12 +950,12 @@ CheckDemoLabel:
       End Try
 
       'резервная позиция - 1 цифра
-      strPasteString = Mid(PS, 22, 1)
+      strPart = Mid(PS, 22, 1)
       ' Position 22 must be the digit 0. Exit Try ends the check with the same result as the
       ' Return statements above.
       Try
-         intResultCastType = CInt(strPasteString)
-         If intResultCastType <> 0 Then
+         intPart = CInt(strPart)
+         If intPart <> 0 Then
             blnFlagResults = False
             Message = "Некорректное значение резервной позиции в номере Паспорта сделки."
             Exit Try

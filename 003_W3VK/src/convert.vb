@@ -23,10 +23,8 @@ Module convert
 
     '------------------------------------------------------------------------------
     Public Function FmtOKURS(ByVal OKURS As Decimal) As String
-        Dim cString As String
         ' The cast keeps four decimal places and at most six digits before the point.
-        cString = "CONVERT(decimal(10,4)," & OKURS.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
-        FmtOKURS = cString
+        FmtOKURS = "CONVERT(decimal(10,4)," & OKURS.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
     End Function
     '------------------------------------------------------------------------------
     Public Function FmtOKURSToString(ByVal OKURS As String) As String
@@ -45,17 +43,17 @@ Module convert
 
     '------------------------------------------------------------------------------
     Public Function FmtSumToStr(ByVal strSum As String) As String
-        Dim dblVar As Decimal
+        Dim decSum As Decimal
 
         ' Blank input or the decimal symbol alone counts as zero instead of reaching CDec.
         If Len(Trim(strSum)) = 0 Or Trim(strSum) = Common.strDecimalSymbol Then
-            dblVar = CDec(0)
+            decSum = CDec(0)
         Else
-            dblVar = CDec(strSum)
+            decSum = CDec(strSum)
         End If
 
         ' N2 rounds to two decimals with group separators, e.g. 1234.5 gives 1,234.50 under en-US.
-        FmtSumToStr = dblVar.ToString("N2")
+        FmtSumToStr = decSum.ToString("N2")
     End Function
 
 End Module

@@ -110,7 +110,7 @@ Public Class FrmMain
     Public Sub ToolBar2_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar2.ButtonClick
 
         ' ImageIndex here: 0 accept, 1 edit, 2 reject, 3 refresh, 6 find, 7 exit, 8 the filter
-        ' drop-down, whose menu items do the work. Cases 0, 1, 2 and 4 read ActiveMdiChild.Tag, and
+        ' drop-down, whose menu items do the work. Cases 0, 1 and 2 read ActiveMdiChild.Tag, and
         ' do nothing without an open child window.
         Select Case e.Button.ImageIndex
             Case 0
@@ -153,8 +153,7 @@ Public Class FrmMain
                         frmRub.ShowDialog()
                 End Select
             Case 2
-                Dim strActiveMdiChild As String = Trim(ActiveMdiChild?.Tag)
-                Select Case strActiveMdiChild
+                Select Case Trim(ActiveMdiChild?.Tag)
                     Case "FrmSPR_VAL_OPR"
 
                         SPR_VAL_OPRDel = -1
@@ -175,7 +174,6 @@ Public Class FrmMain
                 Call ChangeResidentFromComboBox(gCurID.RESIDENT_ID)
 
             Case 4
-                Dim strActiveMdiChild As String = Trim(ActiveMdiChild?.Tag)
             Case 5
 
             Case 6
@@ -197,63 +195,61 @@ Public Class FrmMain
 
         Select Case Trim(strActiveMdiChild)
             Case "FrmResidents"
-                If intStateFrmResidents = 0 Then
+                If intStateFrmResidents = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
             Case "FrmUpolnomR"
-                If intStateFrmUpolnomR = 0 Then
+                If intStateFrmUpolnomR = gWinStateNormal Then
 
                 End If
             Case "FrmScheta"
-                If intStateFrmScheta = 0 Then
+                If intStateFrmScheta = gWinStateNormal Then
 
                 End If
             Case "FrmIn_Partner"
-                If intStateFrmIn_Partner = 0 Then
+                If intStateFrmIn_Partner = gWinStateNormal Then
 
                 End If
             Case "FrmListPS_Contract"
-                If intStateFrmListPS_Contract = 0 Then
+                If intStateFrmListPS_Contract = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
             Case "FrmListPS_Credit"
-                If intStateFrmListPS_Credit = 0 Then
+                If intStateFrmListPS_Credit = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
             Case "FrmOplata"
-                If intStateFrmOplata = 0 Then
+                If intStateFrmOplata = gWinStateNormal Then
 
                 End If
             Case "FrmSPR_VAL_OPR"
-                If intStateFrmSPR_VAL_OPR = 0 Then
+                If intStateFrmSPR_VAL_OPR = gWinStateNormal Then
 
                 End If
             Case "FrmSPR_CONFIRM"
-                If intStateFrmSPR_CONFIRM = 0 Then
+                If intStateFrmSPR_CONFIRM = gWinStateNormal Then
 
                 End If
             Case "FrmSPR_RUB"
-                If intStateFrmSPR_RUB = 0 Then
+                If intStateFrmSPR_RUB = gWinStateNormal Then
 
                 End If
             Case "FrmOBESPECH"
-                If intStateFrmOBESPECH = 0 Then
+                If intStateFrmOBESPECH = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
             Case "FrmREZERV"
-                If intStateFrmREZERV = 0 Then
+                If intStateFrmREZERV = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
             Case "FrmKREDIT"
-                If intStateFrmKREDIT = 0 Then
+                If intStateFrmKREDIT = gWinStateNormal Then
                     FToolBarAdd.Enabled = True
                 End If
         End Select
     End Sub
 
     Private Sub FrmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
-        Dim strGlobalDateEntry As String = "01.06.2006"
 
         ' A gChkType of Z, in either case, marks the caption as a demonstration version.
         If UCase(gChkType) = "Z" Then
@@ -337,8 +333,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub mnuHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim hwindow As Object
-        hwindow = Shell("hh.exe VK.CHM", AppWinStyle.NormalNoFocus)
+        Shell("hh.exe VK.CHM", AppWinStyle.NormalNoFocus)
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
@@ -439,7 +434,7 @@ Public Class FrmMain
 
     End Sub
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuUpolnomb.Click
+    Private Sub MnuUpolnomb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuUpolnomb.Click
         Dim frm As New FrmUpolnomb
         frm.ShowDialog()
     End Sub

@@ -146,7 +146,7 @@ Public Class frmselbank
     ''' Reads the current row by column position, not by name. Index 0 is the bank id and indexes 1
     ''' to 9 go to the globals in the order listed, so the column order returned by BANKS_SELECT
     ''' must match this list. DBNull becomes 0 or an empty string, text is trimmed, and the form is
-    ''' disposed afterwards. A current row is needed, so this must not run on an empty grid.
+    ''' then closed with Me.Close(). A current row is needed, so this must not run on an empty grid.
     ''' </summary>
     Private Sub SelectBank()
         If IsDBNull(grdBANKS.Item(grdBANKS.CurrentRowIndex, 0)) Then
