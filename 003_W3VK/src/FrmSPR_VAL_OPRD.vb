@@ -445,7 +445,7 @@ Public Class FrmSPR_VAL_OPRD
 
     Private Function Check() As Boolean
         Dim intNumber As Integer
-        Dim dblSum As Double
+        Dim dblValue As Double
         Dim res As Boolean
         Dim ctlNumberSpravki
 
@@ -577,8 +577,8 @@ Public Class FrmSPR_VAL_OPRD
             Exit Function
         Else
             Try
-                dblSum = (tbSUMP.Text)
-                If dblSum <= 0 Then
+                dblValue = (tbSUMP.Text)
+                If dblValue <= 0 Then
                     Beep()
                     MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                     tbSUMP.Focus()
@@ -630,8 +630,8 @@ Public Class FrmSPR_VAL_OPRD
                 res = False
             Else
                 Try
-                    dblSum = (tbSUMK.Text)
-                    If dblSum <= 0 Then
+                    dblValue = (tbSUMK.Text)
+                    If dblValue <= 0 Then
                         Beep()
                         MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                         tbSUMK.Focus()
@@ -645,8 +645,8 @@ Public Class FrmSPR_VAL_OPRD
                 End Try
 
                 Try
-                    dblSum = (tbKKURS.Text)
-                    If dblSum <= 0 Then
+                    dblValue = (tbKKURS.Text)
+                    If dblValue <= 0 Then
                         Beep()
                         MsgBox("Некорректное значение суммы.", MsgBoxStyle.Exclamation, Me.Text)
                         tbKKURS.Focus()
